@@ -48,7 +48,7 @@ Public Class CalcUnit
     ''' The setter ignores idx and inserts the value in descending order. The getter returns 0 for
     ''' an idx outside 1 to 10.
     ''' </summary>
-    Public Property BeginLoop(ByVal idx As Short) As Short
+    Default Public Property BeginLoop(ByVal idx As Short) As Short
         'Insert the value in descending order in 
         'an array of size 10.
         Get

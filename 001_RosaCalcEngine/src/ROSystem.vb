@@ -174,4 +174,83 @@ Err_DoCalc:
 
     End Sub
 
+    ''' <summary>
+    ''' Builds CalcOrder from the system feed, following each stream to the unit that takes it in
+    ''' (FlowsTo). A unit is placed once all its feeds are calculated; a convergence whose missing
+    ''' feed comes back from its own outflow opens a recycle loop, and that feed is marked EndLoop.
+    ''' Each output stream that closes loops (a recycle back to a placed convergence, or the
+    ''' control stream of a variable pump) is placed after its unit, with the positions where those
+    ''' loops begin. CalcFlag holds a unit's position and marks a stream as calculated.
+    ''' </summary>
+    Public Sub SetCalcOrder()
+        On Error GoTo Err_SetCalcOrder
+        mvarCalcOrder = New colCalcOrder
+        mvarFeed.CalcFlag = 1
+        PlaceUnit(mvarFeed, 0)
+        Exit Sub
+
+Err_SetCalcOrder:
+        EH.colMsg.Add("*Exception in ROSystem:SetCalcOrder: " & Err.Description)
+    End Sub
+    Private Sub PlaceUnit(ByVal oStream As Stream, ByVal nDepth As Short)
+        Dim oUnit As Object = oStream.FlowsTo
+        Dim oFeed, oOut As Stream
+        Dim oEntry As CalcUnit
+        Dim nLoops As Integer
+        If oUnit Is Nothing Then Exit Sub
+        If oUnit.CalcFlag > 0 Then Exit Sub
+        For Each oFeed In UnitFeeds(oUnit)
+            If oFeed.CalcFlag = 0 Then
+                If TypeName(oUnit) <> "Convergence" OrElse Not FlowsBackTo(oUnit, oUnit.OutFlow, New Collection) Then Exit Sub
+                oFeed.EndLoop = True
+                oUnit.InLoop = True
+                nDepth = nDepth + 1
+            End If
+        Next
+        If TypeName(oUnit) = "Stage" AndAlso oUnit.InLoop Then nDepth = nDepth + 1
+        mvarCalcOrder.Add(nDepth, oUnit, 0)
+        oUnit.CalcFlag = mvarCalcOrder.Count
+        For Each oOut In UnitOutputs(oUnit)
+            oOut.CalcFlag = 1
+            nLoops = 0
+            If Not oOut.LoopsTo Is Nothing AndAlso oOut.LoopsTo.CalcFlag > 0 Then nLoops = nLoops + 1
+            If oOut.EndLoop AndAlso oOut.FlowsTo.CalcFlag > 0 Then nLoops = nLoops + 1
+            If nLoops > 0 Then
+                oEntry = mvarCalcOrder.Add(nDepth, oOut, nLoops)
+                If Not oOut.LoopsTo Is Nothing AndAlso oOut.LoopsTo.CalcFlag > 0 Then oEntry(1) = oOut.LoopsTo.CalcFlag
+                If oOut.EndLoop AndAlso oOut.FlowsTo.CalcFlag > 0 Then oEntry(1) = oOut.FlowsTo.CalcFlag
+            End If
+            PlaceUnit(oOut, nDepth - nLoops)
+        Next
+    End Sub
+    Private Function FlowsBackTo(ByVal oTarget As Object, ByVal oStream As Stream, ByVal colSeen As Collection) As Boolean
+        Dim oUnit As Object = oStream.FlowsTo
+        Dim oSeen As Object
+        Dim oOut As Stream
+        If oUnit Is Nothing Then Return False
+        If oUnit Is oTarget Then Return True
+        For Each oSeen In colSeen
+            If oSeen Is oUnit Then Return False
+        Next
+        colSeen.Add(oUnit)
+        For Each oOut In UnitOutputs(oUnit)
+            If FlowsBackTo(oTarget, oOut, colSeen) Then Return True
+        Next
+        Return False
+    End Function
+    Private Function UnitFeeds(ByVal oUnit As Object) As Stream()
+        Select Case TypeName(oUnit)
+            Case "Stage" : Return New Stream() {oUnit.Feed_Stream}
+            Case "Convergence" : Return New Stream() {oUnit.Feed1, oUnit.Feed2}
+            Case Else : Return New Stream() {oUnit.Feed}
+        End Select
+    End Function
+    Private Function UnitOutputs(ByVal oUnit As Object) As Stream()
+        Select Case TypeName(oUnit)
+            Case "Stage" : Return New Stream() {oUnit.Permeate_Stream, oUnit.Concentrate_Stream}
+            Case "Divergence" : Return New Stream() {oUnit.OutFlow1, oUnit.OutFlow2}
+            Case Else : Return New Stream() {oUnit.OutFlow}
+        End Select
+    End Function
+
 End Class

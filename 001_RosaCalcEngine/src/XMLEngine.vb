@@ -513,7 +513,7 @@ ErrorHandler:
         ' If the attribute is missing, .Value fails on Nothing. The handler logs a message and the
         ' function returns this Nothing, which Val turns into 0.
         GetNamedAttribute = Nothing 'clean return
-        Return xNode.Attributes.Item(strAttribName).Value
+        Return xNode.Attributes(strAttribName).Value
 ErrorHandler:
         EH.colMsg.Add("*Exception in XMLEngine:GetNamedAttribute: " & Err.Description)
     End Function
