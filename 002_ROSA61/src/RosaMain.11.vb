@@ -23,6 +23,55 @@ Partial Module RosaMain
         LANGUAGE_CHINESE = 2
     End Enum
 
+    ''' <summary>
+    ''' Source and destination types of the recirculation and blend wiring: the stream codes of
+    ''' modDrawSystem that FindSystemStream and FindPassStream read.
+    ''' </summary>
+    Public Enum eStage
+        feed = STAGE_FEED
+        concentrate = STAGE_CONCENTRATE_OUTPUT
+        permeate = PASS_PERMEATE_OUTPUT
+        passFeed = PASS_FEED
+        passConcentrate = PASS_CONCENTRATE_OUTPUT
+        sysFeed = TANK_FEED
+        product = SYSTEM_PERMEATE_OUTPUT
+        sysConcentrate = SYSTEM_CONCENTRATE_OUTPUT
+        convergence = CONVERGENCE_FEED1
+        system = CONVERGENCE_FEED2
+        convergenceOut = CONVERGENCE_OUTPUT
+        divergence = DIVERGENCE_FEED
+        divergenceOut1 = DIVERGENCE_OUTPUT1
+        divergenceOut2 = DIVERGENCE_OUTPUT2
+    End Enum
+
+    ''' <summary>
+    ''' The same stream codes under the names the pass and system wiring uses.
+    ''' </summary>
+    Public Enum eRosaObjects
+        ROBJ_STAGE = STAGE_FEED
+        ROBJ_PERMEATE = STAGE_PERMEATE_OUTPUT
+        ROBJ_CONCENTRATE = STAGE_CONCENTRATE_OUTPUT
+        ROBJ_FEED = PASS_FEED
+        ROBJ_PRODUCT = PASS_PERMEATE_OUTPUT
+        ROBJ_PA_RO_SYS_CONCENTRATE = PASS_CONCENTRATE_OUTPUT
+        ROBJ_RO_SYS_FEED = TANK_FEED
+        ROBJ_PA_RO_SYS_PRODUCT = SYSTEM_PERMEATE_OUTPUT
+        ROBJ_PA_RO_SYS_CONVERGE = SYSTEM_CONCENTRATE_OUTPUT
+        ROBJ_CONVERGE = CONVERGENCE_FEED1
+        ROBJ_CONVERGE_FEED = CONVERGENCE_FEED2
+        ROBJ_PA_CONVERGE = CONVERGENCE_OUTPUT
+    End Enum
+
+    ''' <summary>
+    ''' cSystemPass.RecircOption. 2 sends the last pass's concentrate to the first pass's feed.
+    ''' </summary>
+    Public Enum eRSTYPE
+        recirc_none = 0
+        recirc_same_pass = 1
+        recirc_rt_last_pass = 2
+        recirc_from_to = 3
+    End Enum
+
     Public Sub ScaleChangeTemp()
         Dim dblTCFStkv As Object
         dblTCFStkv = 3020

@@ -497,6 +497,24 @@ Err_Hand:
     End Function
 
     ''' <summary>
+    ''' Formats a number in the given culture the way pH is shown, e.g. 7.6 or 6.87.
+    ''' </summary>
+    Public Function FcnNum(ByVal dblEntry As Double, ByVal sCulture As String) As String
+        FcnNum = dblEntry.ToString("0.0#", New System.Globalization.CultureInfo(sCulture))
+    End Function
+
+    ''' <summary>
+    ''' Returns sText, or for zh-CN its translation from the Strings resources where there is one.
+    ''' </summary>
+    Public Function FcnStr(ByVal sCulture As String, ByVal sText As String) As String
+        FcnStr = sText
+        If sCulture = "zh-CN" Then
+            Dim s As String = New System.Resources.ResourceManager("ROSA61.Strings", GetType(cState).Assembly).GetString(sText)
+            If s > "" Then FcnStr = s
+        End If
+    End Function
+
+    ''' <summary>
     ''' Returns True on the first item equal to s, and False for an empty collection or no match.
     ''' </summary>
     Private Function priChkColItem(ByRef o As Collection, ByVal s As String) As Boolean

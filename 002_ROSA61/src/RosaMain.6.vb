@@ -390,7 +390,7 @@ Partial Module RosaMain
                     End If
                 End If
             Next intJ
-            objStream.CalBalancedConc(cWater.CalBase.IonicConc) '11/11/2008
+            objStream.CalBalancedConc(cWater.CalBase.IonicConc, "Na", "Cl") '11/11/2008
             If vConclevel > 0 Then
                 objStream.CalcGasEquilibrium(cWater.CalEquilibrium.calCO3, intErrCode, errMsg, gdblTraceCarbonate, gdblTraceBicarbonate)
             End If
@@ -626,7 +626,7 @@ Partial Module RosaMain
 ' False is returned without adding the case.
 ErrorHandler:
         AssignVariables2Object = False
-        LogError(Err, "modRosaMain:AssignVariables2Object")
+        EH.LogError(Err, "modRosaMain:AssignVariables2Object")
     End Function
 #End Region
 

@@ -242,7 +242,7 @@ ErrHandler:
         'Match all feedwater to the values from the case to be replicated
         Dim oWFeed As cWater
         For i = 1 To oSrc.WaterFeeds.Count
-            oWFeed = New cWater
+            oWFeed = New cWater("modRosaMain:CpCaseData")
             oSrc.CpWaterData(oSrc.WaterFeeds.Item(i), oWFeed)
             ' Keyed by the source position as a string, the same way CpRosaSys keys passes.
             oTarget.WaterFeeds.Add(oWFeed, CStr(i))

@@ -388,7 +388,7 @@ EHandler:
         On Error GoTo EHandler
 
         'Set threshold temp for min and max temperature
-        If intTUnit = cROSAMain.englishunit Then
+        If intTUnit = cROSAMain.TempUnit.Fahrenheit Then
             minTUpBound = 32
             minTLowBound = 32
             maxTUpBound = 113

@@ -98,7 +98,7 @@ L0:
         ROSAProject.Open(fs)
         CheckEntryPaths(ROSAProject, StartupPath & "\temp")
         ROSAProject.Unzip(StartupPath & "\temp")      ' All we support so far is 1 file per archive
-        Dim tmpfFile As String = StartupPath & "\temp\rosafile.xml"
+        Dim tmpfFile As String = StartupPath & "\temp\ROSAfile.xml"
         xDoc.XmlResolver = Nothing
         xDoc.Load(tmpfFile)
         System.IO.File.Delete(tmpfFile)
@@ -116,10 +116,10 @@ L0:
     End Sub
 
     Private Sub CheckEntryPaths(ByVal arc As Archive, ByVal sDest As String)
-        Dim sBase As String = Path.GetFullPath(sDest).TrimEnd("\"c) & "\"
+        Dim sBase As String = Path.GetFullPath(sDest).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
         For Each ai As ArchiveItem In arc
             Dim sTarget As String = Path.GetFullPath(Path.Combine(sBase, ai.Name))
-            ' The trailing backslash added above keeps a sibling folder such as temp2 from passing
+            ' The trailing separator added above keeps a sibling folder such as temp2 from passing
             ' this prefix test. Entries whose resolved path leaves the folder are rejected before
             ' Unzip writes anything.
             If Not sTarget.StartsWith(sBase, StringComparison.OrdinalIgnoreCase) Then

@@ -110,7 +110,7 @@ Public Class cDrawing
         End If
 
         ' Add chemical for p1 scaling.
-        If oProject.ScalingType = eScale.Conventional_Antiscalant Then AddP1Chem(P, oProject.Dosing_Chem.RName, oProject.Fed_Adjusted.pH)
+        If oProject.ScalingType = cROSAFeed.TypeScaling.Adj_pH Then AddP1Chem(P, oProject.Dosing_Chem.RName, oProject.Fed_Adjusted.pH)
         Exit Sub
 L0:
         ' Errors are logged and not rethrown. Controls already added stay on the panel.

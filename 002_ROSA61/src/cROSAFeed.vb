@@ -6,13 +6,15 @@ Friend Class cROSAFeed
 
 #Region "Feed Streams"
     ''' <summary>
-    ''' These select which scaling target CalcScaling meets when it sets the adjusted feed.
+    ''' These select which scaling target CalcScaling meets when it sets the adjusted feed. The
+    ''' first three are also the case's ScalingType codes: 0 no chemical, 1 pH adjustment, 2
+    ''' ion-exchange softening.
     ''' </summary>
     Public Enum TypeScaling
         No_Chemical
         Adj_pH
-        Rej_LSI
         Softening
+        Rej_LSI
         SDIndex
     End Enum
 

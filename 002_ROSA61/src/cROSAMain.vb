@@ -36,6 +36,13 @@ Friend Class cROSAMain
         ElementProd = 5
         DosingChem = 6
     End Enum
+    ''' <summary>
+    ''' Temperature unit index, as in cState.TempUnit.
+    ''' </summary>
+    Public Enum TempUnit
+        Celsius = 1
+        Fahrenheit = 2
+    End Enum
 	''' <summary>
 	''' Left_Renamed is the left edge. In pos it is a fraction of the parent rect, in Coordinate an
 	''' absolute value.

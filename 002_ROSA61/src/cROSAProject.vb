@@ -80,6 +80,14 @@ Public Class cROSAProject
             Cases = mvarCase(sKey)
         End Get
     End Property
+    Public ReadOnly Property Item(ByVal sKey As String) As cROSAProjItem
+        Get
+            Item = Cases(sKey)
+        End Get
+    End Property
+    Public Function getCase(ByVal sKey As String) As cROSAProjItem
+        getCase = Cases(sKey)
+    End Function
     Public Function GetMaxCaseNum() As Integer
         ' Count equals the highest case number only while the keys run contiguously from "1".
         ' RemoveCase restores that; Add does not check it.

@@ -53,18 +53,18 @@ Public Class clsRunCalcs
             CalcScaling = 1
         Else
             Select Case oProject.Item(nCurrentCase).ScalingType
-                Case cF_Type.anFeedWater
+                Case cROSAFeed.TypeScaling.No_Chemical
                     CalcScaling = 1
-                Case cF_Type.to62Adjpro
+                Case cROSAFeed.TypeScaling.Adj_pH
                     CalcScaling = 2
-                Case cF_Type.to621Adjsco
+                Case cROSAFeed.TypeScaling.Softening
                     CalcScaling = 2
             End Select
         End If
 
         Select Case CalcScaling
             Case 2     'When ROSA has pH adjusted
-                If oProject.Item(nCurrentCase).ScalingType = cF_Type.anFeedWater Then 'When ROSA does not softened water, no acid is used for adjusting pH
+                If oProject.Item(nCurrentCase).ScalingType = cROSAFeed.TypeScaling.No_Chemical Then 'When ROSA does not softened water, no acid is used for adjusting pH
                     oProject.Item(nCurrentCase).AcidAdded.Value = 0
                 End If
                 ' If any membrane has a zero borate B value, boron is cleared from both the
@@ -140,7 +140,7 @@ Public Class clsRunCalcs
         Next jj
 
         ' This assumes pass 1 exists.
-        If oProject.Item(nCurrentCase).ScalingType = cF_Type.to621Adjsco Then
+        If oProject.Item(nCurrentCase).ScalingType = cROSAFeed.TypeScaling.Softening Then
             oProject.Item(nCurrentCase).RO_System.Passes.Item(1).SideFeed.PH = 0
         End If
         'Assign widget_guid to each component

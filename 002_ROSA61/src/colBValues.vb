@@ -24,7 +24,7 @@ Public Class colBValues
     ''' The key is typed String, so a number passed here is looked up as a key, not as a position. A
     ''' missing key is logged and recorded, and Nothing is returned.
     ''' </summary>
-    Public Property Item(ByVal vntIndexKey As String) As cBValue
+    Default Public Property Item(ByVal vntIndexKey As String) As cBValue
         Get
             Try
                 Item = mCol.Item(vntIndexKey)

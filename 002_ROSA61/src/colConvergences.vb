@@ -16,7 +16,7 @@ Public Class colConvergences
     ''' <summary>
     ''' Accepts a key or a position starting at 1. A missing entry throws to the caller.
     ''' </summary>
-    Public Property Item(ByVal vntIndexKey As Object) As cConvergence
+    Default Public Property Item(ByVal vntIndexKey As Object) As cConvergence
         Get
             Item = mCol.Item(vntIndexKey)
         End Get

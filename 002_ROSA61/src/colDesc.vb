@@ -17,7 +17,7 @@ Public Class colDesc
     ''' Accepts a key or a position starting at 1. A missing entry throws rather than returning
     ''' Nothing.
     ''' </summary>
-    Public Property Item(ByVal vntIndexKey As Object) As cDesc
+    Default Public Property Item(ByVal vntIndexKey As Object) As cDesc
         Get
             Item = mCol.Item(vntIndexKey)
         End Get

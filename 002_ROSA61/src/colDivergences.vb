@@ -14,7 +14,7 @@ Public Class colDivergences
             Divergence = mvarDivergence
         End Get
     End Property
-    Public Property Item(ByVal vntIndexKey As Object) As cDivergence
+    Default Public Property Item(ByVal vntIndexKey As Object) As cDivergence
         Get
             Item = mCol.Item(vntIndexKey)
         End Get

@@ -13,7 +13,7 @@ Public Class colElements
             mvarElement = Value
         End Set
     End Property
-    Public Property Item(ByVal vntIndexKey As Object) As cElement
+    Default Public Property Item(ByVal vntIndexKey As Object) As cElement
         Get
             Try
                 ' CStr turns a number into a key, so Item(2) looks up key "2" and never returns

@@ -17,7 +17,7 @@ Public Class colPVs
     ''' Numbers are looked up as keys, not positions. A missing key returns Nothing with no log, so
     ''' callers must check for Nothing.
     ''' </summary>
-    Public Property Item(ByVal vntIndexKey As String) As cPV
+    Default Public Property Item(ByVal vntIndexKey As String) As cPV
         Get
             Try
                 Item = mCol.Item(vntIndexKey)

@@ -17,7 +17,7 @@ Public Class colQty
     ''' Accepts a key or a position starting at 1. A missing entry is logged and recorded, and
     ''' Nothing is returned.
     ''' </summary>
-    Public Property Item(ByVal vntIndexKey As Object) As cQty
+    Default Public Property Item(ByVal vntIndexKey As Object) As cQty
         Get
             Try
                 Item = mCol.Item(vntIndexKey)

@@ -13,7 +13,7 @@ Public Class colSolutes
             mvarSolute = Value
         End Set
     End Property
-    Public Property Item(ByVal vntIndexKey As Object) As cSolute
+    Default Public Property Item(ByVal vntIndexKey As Object) As cSolute
         Get
             Try
                 ' CStr turns numbers into keys. A missing key is only logged, and Nothing is

@@ -20,7 +20,7 @@ Public Class colStages
     ''' The key is typed String, so numbers are looked up as keys. A missing key returns Nothing
     ''' silently.
     ''' </summary>
-    Public Property Item(ByVal vntIndexKey As String) As cStage
+    Default Public Property Item(ByVal vntIndexKey As String) As cStage
         Get
             Try
                 Item = mCol.Item(vntIndexKey)

@@ -409,7 +409,7 @@ errHandler:
         cState.nCurrentCase = 1
         cState.bDraw = True
         '--- Assign all variables to object in order to make the objects consistent
-        Call RosaMain.AssignVariables2Object(oProject)
+        Call RosaMain.AssignVariables2Object(oProject, True)
 
         nMaxCase = oProject.GetMaxCaseNum
         nFeed = oProject.Item(cState.nCurrentCase).RO_System.Passes.Count

@@ -23,13 +23,13 @@ Partial Public Class frmMain
 
 		' nColIndex says which grid column was edited: COL_MAT_CONC, COL_MAT_PPM_CACO3 or
 		' COL_MAT_CONC_MEGL.
-		blnOK = ReCalcSolution(oProject.getCase(cState.nCurrentCase).WaterFeeds.getFeed(cState.nCurrentFeed), nColIndex)
+		blnOK = ReCalcSolution(oProject.getCase(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed), nColIndex)
 		If blnOK Then
-			blnOK = ReCalcSolutionOnpH(oProject.getCase(cState.nCurrentCase).WaterFeeds.getFeed(cState.nCurrentFeed), blnFlag)
-			Call oProject.getCase(cState.nCurrentCase).WaterFeeds.getFeed(cState.nCurrentFeed).CalBalancedConc(cWater.CalBase.IonicConc, mstrBalCatIon, mstrBalAnion)
+			blnOK = ReCalcSolutionOnpH(oProject.getCase(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed), blnFlag)
+			Call oProject.getCase(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).CalBalancedConc(cWater.CalBase.IonicConc, mstrBalCatIon, mstrBalAnion)
 			gblnDataChanged = True
 			Call oProject.getCase(cState.nCurrentCase).CalWaterMixture("UpdateFeedTabControls")
-			Call LoadCalIonConc2Grid(oProject.getCase(cState.nCurrentCase).WaterFeeds.getFeed(cState.nCurrentFeed), "UpdateFeedTabControls")
+			Call LoadCalIonConc2Grid(oProject.getCase(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed), "UpdateFeedTabControls")
 			Call DisplayConcSum()
 			dblFeedTDS = LoadTotalIons
 			mblnEnableScaling = ChkScaling

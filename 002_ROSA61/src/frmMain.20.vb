@@ -307,10 +307,10 @@ ErrHand:
 
             ' Index 0 of the unit list means Celsius. Any other index is taken as Fahrenheit.
             If cboTempUnit.SelectedIndex = 0 Then
-                .Temperature.Unit_Index = BT_Temperature_unit.degree_c
+                .Temperature.Unit_Index = cROSAMain.TempUnit.Celsius
                 .Temperature.Unit = "°C"
             Else
-                .Temperature.Unit_Index = BT_Temperature_unit.degree_f
+                .Temperature.Unit_Index = cROSAMain.TempUnit.Fahrenheit
                 .Temperature.Unit = "°F"
             End If
 

@@ -114,7 +114,7 @@ ErrHandler:
 
         ' Ion exchange uses the untreated feed pH and zero target, with the calcium and magnesium
         ' leakages entered.
-        RunScalingCal("frmMain:CalScaleSoftening", oProject.Item(CStr(nCurrentCase)), cROSAFeed.TypeScaling.IonExchange, sngTemp, oProject.Item(CStr(nCurrentCase)).WaterFed.pH, 0, dCaLeak, dMgLeak, oProject.Temperature_Unit, nErr, sErr, 20, 0.02)
+        RunScalingCal("frmMain:CalScaleSoftening", oProject.Item(CStr(nCurrentCase)), cROSAFeed.TypeScaling.Softening, sngTemp, oProject.Item(CStr(nCurrentCase)).WaterFed.pH, 0, dCaLeak, dMgLeak, oProject.Temperature_Unit, nErr, sErr, 20, 0.02)
 
         If nErr = 0 Then
             LoadScalingConc2Grid(oProject.Item(CStr(nCurrentCase)), "frmMain:CalScaleSoftening")
@@ -168,7 +168,7 @@ ErrHandler:
         ' Recovery is entered in percent and stored as a fraction, for example 75 becomes 0.75.
         oProject.Item(CStr(nCurrentCase)).ScalingRecovery = CDbl(txtScalingRecovery.Text) / 100
 
-        RunScalingCal("frmMain:CalcScalePh", oProject.Item(CStr(nCurrentCase)), cROSAFeed.TypeScaling.PhAdjust, sngTemp, nPH, 0, 0, 0, oProject.Temperature_Unit, nErr, sErr, 20, 0.02)
+        RunScalingCal("frmMain:CalcScalePh", oProject.Item(CStr(nCurrentCase)), cROSAFeed.TypeScaling.Adj_pH, sngTemp, nPH, 0, 0, 0, oProject.Temperature_Unit, nErr, sErr, 20, 0.02)
 
         If nErr = 0 Then
             LoadScalingConc2Grid(oProject.Item(CStr(nCurrentCase)), "frmMain:CalcScalePh")
@@ -308,9 +308,9 @@ ErrHandler:
         ' Stiff-Davis (ReverseLSI) is used. The same split picks the label and the displayed index
         ' below.
         If oProject.Item(CStr(nCurrentCase)).WaterFed.TDS.Value < 10000 And oProject.Item(CStr(nCurrentCase)).Fed_Rejected.TDS.Value < 10000 Then
-            RunScalingCal("frmMain:CalcScaleConc", oProject.Item(CStr(nCurrentCase)), cROSAFeed.TypeScaling.ForwardLSI, sngTemp, nPH, nConc, 0, 0, oProject.Temperature_Unit, nErr, sErr, 20, 0.01)
+            RunScalingCal("frmMain:CalcScaleConc", oProject.Item(CStr(nCurrentCase)), cROSAFeed.TypeScaling.Rej_LSI, sngTemp, nPH, nConc, 0, 0, oProject.Temperature_Unit, nErr, sErr, 20, 0.01)
         Else
-            RunScalingCal("frmMain:CalcScaleConc", oProject.Item(CStr(nCurrentCase)), cROSAFeed.TypeScaling.ReverseLSI, sngTemp, nPH, nConc, 0, 0, oProject.Temperature_Unit, nErr, sErr, 20, 0.01)
+            RunScalingCal("frmMain:CalcScaleConc", oProject.Item(CStr(nCurrentCase)), cROSAFeed.TypeScaling.SDIndex, sngTemp, nPH, nConc, 0, 0, oProject.Temperature_Unit, nErr, sErr, 20, 0.01)
         End If
 
         If nErr = 0 Then

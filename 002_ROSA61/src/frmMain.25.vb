@@ -11,6 +11,21 @@ Partial Public Class frmMain
 #Region " Windows Form Designer generated code "
 #End Region
     '---------- config passes
+    ''' <summary>
+    ''' Unit set IDs (oProject.Unit.ID): 1 gpm, 2 gpd, 3 m³/h, 4 m³/d.
+    ''' </summary>
+    Private Enum eUnits
+        US = 1
+        SI = 2
+        SI_Liters = 3
+        SI_m3 = 4
+    End Enum
+    ''' <summary>
+    ''' UpdateConfigFields code of the flux box: focus goes on to the permeate flow.
+    ''' </summary>
+    Private Enum eUI_ConfigOptions
+        CONST_PERMFLUX = 3
+    End Enum
     Private Sub UpdateConfigPermFlux()
         On Error GoTo EH
 

@@ -119,10 +119,10 @@ MyError:
         ' its key becomes the combo item that the handler reads back as the case number.
         For i = 1 To oProject.GetMaxCaseNum
             RosaMain.goRosa.ReCalcProjOnConvUnit(oProject(CStr(i)), -1, oProject.Flow_Unit_Idx, oProject.sFlowUnit, _
-                                                 cROSAMain.QtyType.Flow, False)
+                                                 cROSAMain.QtyType.flowunit, False)
             '4.0.0.1 (2) 11/13/07, changed pressure unit type enumerator
             RosaMain.goRosa.ReCalcProjOnConvUnit(oProject(CStr(i)), -1, oProject.Press_Unit_Idx, oProject.sPressUnit, _
-                                                 cROSAMain.QtyType.Pressure, False)
+                                                 cROSAMain.QtyType.PressureUnit, False)
             cboCase.Items.Add(CStr(i))
         Next i
 
@@ -413,7 +413,7 @@ MyError:
         RosaMain.EH.LogError(Err(), "frmMain:cboCase_SelectedIndexChanged")
     End Sub
 
-    Private Sub DisplayProjCaseData(ByVal oP As prinelor.DOMAIN.cROSAProjItem, ByVal sFrom As String, Optional ByVal intFeedIdx As Integer = 1)
+    Private Sub DisplayProjCaseData(ByVal oP As cROSAProjItem, ByVal sFrom As String, Optional ByVal intFeedIdx As Integer = 1)
         'Displays one projitem's data 
         '4.0.0.1(4) - Added clsEventHandler calls ---
 

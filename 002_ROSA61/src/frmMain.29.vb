@@ -30,7 +30,7 @@ Partial Public Class frmMain
 		For i = 1 To oProject.GetMaxCaseNum 
 			For jj = 1 To oProject.Item(CStr(i)).WaterFeeds.Count
 				Temp = oProject.Item(CStr(i)).WaterFeeds.Item(jj).Temperature.Value
-				ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "A")
+				ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "A")
 				AssignWaterTemp(oProject.Item(CStr(i)).WaterFeeds.Item(jj), ConvT, intTo, "A")
                 ' Only the feed shown on screen refreshes the display; the other cases are
                 ' converted silently.
@@ -40,54 +40,54 @@ Partial Public Class frmMain
 			Next 
 			
 			Temp = oProject.Item(CStr(i)).WaterFed.Temperature.Value
-			ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "B")
+			ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "B")
 			PrintLine(LogFile, "T1=" & CType(Temp, String) & " T2=" & CType(ConvT, String))
 			AssignWaterTemp(oProject.Item(CStr(i)).WaterFed, ConvT, intTo, "B")
             If i = nCurrentCase Then UpdateTemperatures("RecalcTemp")
 			
 			Temp = oProject.Item(CStr(i)).Fed_Adjusted.Temperature.Value
-			ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "C")
+			ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "C")
 			AssignWaterTemp(oProject.Item(CStr(i)).Fed_Adjusted, ConvT, intTo, "C")
             If (i = nCurrentCase) Then UpdateTemperatures("RecalcTemp")
 			
 			Temp = oProject.Item(CStr(i)).RO_System.feed_stream.Temperature.Value
-			ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "D")
+			ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "D")
             AssignWaterTemp(oProject.Item(CStr(i)).RO_System.feed_stream, ConvT, intTo, "D")
 			
 			Temp = oProject.Item(CStr(i)).RO_System.Concentrate_Stream.Temperature.Value
-			ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "E")
+			ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "E")
 			AssignWaterTemp(oProject.Item(CStr(i)).RO_System.Concentrate_Stream, ConvT, intTo, "E")
 			
 			Temp = oProject.Item(CStr(i)).RO_System.permeate_stream.Temperature.Value
-			ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "F")
+			ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "F")
 			AssignWaterTemp(oProject.Item(CStr(i)).RO_System.permeate_stream, ConvT, intTo, "F")
 			
 			For jj = 1 To oProject.Item(CStr(i)).RO_System.Passes.Count
                 pass = oProject.Item(CStr(i)).RO_System.Passes.Item(jj)
 				Temp = oProject.Item(CStr(i)).RO_System.Passes.Item(jj).feed_stream.Temperature.Value
-				ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "G")
+				ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "G")
                 AssignWaterTemp(pass.feed_stream, ConvT, intTo, "G")
 				
                 Temp = oProject.Item(CStr(i)).RO_System.Passes.Item(jj).Concentrate_Stream.Temperature.Value
-				ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "H")
+				ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "H")
                 AssignWaterTemp(pass.Concentrate_Stream, ConvT, intTo, "H")
 				
                 Temp = oProject.Item(CStr(i)).RO_System.Passes.Item(jj).permeate_stream.Temperature.Value
-				ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "I")
+				ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "I")
                 AssignWaterTemp(pass.permeate_stream, ConvT, intTo, "I")
 				
 				For k = 1 To oProject.Item(CStr(i)).RO_System.Passes.Item(jj).Stages.Count
                     oStage = oProject.Item(CStr(i)).RO_System.Passes.Item(jj).Stages.Item(CStr(k))
                     Temp = oProject.Item(CStr(i)).RO_System.Passes.Item(jj).Stages.Item(CStr(k)).feed_stream.Temperature.Value
-					ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "J")
+					ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "J")
                     AssignWaterTemp(oStage.feed_stream, ConvT, intTo, "J")
 					
 					Temp = oProject.Item(CStr(i)).RO_System.Passes.Item(jj).Stages.Item(CStr(k)).Concentrate_Stream.Temperature.Value
-					ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "K")
+					ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "K")
                     AssignWaterTemp(oStage.Concentrate_Stream, ConvT, intTo, "K")
 					
 					Temp = oProject.Item(CStr(i)).RO_System.Passes.Item(jj).Stages.Item(CStr(k)).permeate_stream.Temperature.Value
-					ConvT = goRosa.ConvertUnit(intTo, ROSA.cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "L")
+					ConvT = goRosa.ConvertUnit(intTo, cROSAMain.QtyType.TemperatureUnit, Temp, intFrom, "L")
                     AssignWaterTemp(oStage.permeate_stream, ConvT, intTo, "L")
 				Next 
 			Next 

@@ -67,7 +67,7 @@ Partial Public Class frmMain
 
         Call RunScalingCal("frmMain:ChangeCaOrMgLeakValue", _
                            oProject.item(cState.nCurrentCase), _
-                           TYPE_SCALING_SOFTDOSE, _
+                           cROSAFeed.TypeScaling.Softening, _
                            fTemp, _
                            oProject.item(cState.nCurrentCase).WaterFed.pH, _
                            0.0, _
@@ -76,7 +76,7 @@ Partial Public Class frmMain
                            oProject.Temperature_Unit, _
                            nLocErr, _
                            sMsg, _
-                           cState.nSaturateIndex, _
+                           20, _
                            0.02)
 
         Call LoadScalingConc2Grid(oProject.item(cState.nCurrentCase), "ChangeCaOrMgLeakValue")
@@ -457,7 +457,7 @@ LocalErrHandler:
 
         '******Sets up scaling frame depending on scaling type.******
         Select Case oCase.ScalingType
-            Case cROSAFeed.TypeScaling.TYPE_SCALING_NOCHEM 'Scaling with no chemical.
+            Case cROSAFeed.TypeScaling.No_Chemical 'Scaling with no chemical.
                 txtScalePh.Text = FcnNum(oCase.WaterFed.pH, Globalization.CultureInfo.CurrentCulture.Name)
 
                 ' Setting Checked raises the radio's CheckedChanged event. The frame setup and
@@ -489,7 +489,7 @@ LocalErrHandler:
                     ShwScaleMsg()
                 End If
 
-            Case cROSAFeed.TypeScaling.TYPE_SCALING_SOFTDOSE, cROSAFeed.TypeScaling.TYPE_SCALING_DEGAS 'Scaling with softening or acid injection.
+            Case cROSAFeed.TypeScaling.Adj_pH 'Scaling with acid injection.
                 txtScalePh.Text = FcnNum(oCase.Fed_Adjusted.pH, Globalization.CultureInfo.CurrentCulture.Name)
                 If rbUserAdjPh.Checked <> True Then
                     rbUserAdjPh.Checked = True
@@ -521,7 +521,7 @@ LocalErrHandler:
 
                 End If
 
-            Case cROSAFeed.TypeScaling.TYPE_SCALING_SOFTENING 'Scaling with softening by cation exchange.
+            Case cROSAFeed.TypeScaling.Softening 'Scaling with softening by cation exchange.
                 txtScalePh.Text = FcnNum(oCase.WaterFed.pH, Globalization.CultureInfo.CurrentCulture.Name)
 
                 If rbIonExch.Checked <> True Then

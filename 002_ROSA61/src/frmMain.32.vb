@@ -388,6 +388,14 @@ ErrHandler:
         End Select
     End Sub
 
+    ''' <summary>
+    ''' Makes nCase the current case and moves the case bar to it. The caller refills cboCase.
+    ''' </summary>
+    Private Sub ToggleCurrentCase(ByVal nCase As Short)
+        cState.nCurrentCase = nCase
+        Me.CaseBar.Value = nCase
+    End Sub
+
     Private Sub FinalRecircControlsState()
 
         On Error GoTo ErrHandler

@@ -397,6 +397,14 @@ Partial Public Class frmMain
 	''' percentage must be divided by 100 before it is compared with this default.
 	''' </summary>
 	Const DEFAULT_PUMP_EFFICIENCY As Double = 0.8
+	' A new project has one case of one pass with one stage. The leakages are the values
+	' ChkScaleSoftening falls back to. r61.mdb holds the special elements.
+	Const DEFAULT_NUM_PASSES As Short = 1
+	Const DEFAULT_NUM_STAGES As Short = 1
+	Const DEFAULT_CURRENT_CASE_NUM As Short = 1
+	Const DEFAULT_SCALE_CA_LEAK As Double = 0.1
+	Const DEFAULT_SCALE_MG_LEAK As Double = 0
+	Const ROSA_MAIN_DB As String = "r61.mdb"
 	''' <summary>
 	''' This is a tolerance, not a pressure setting. It must stay far below the smallest pressure
 	''' step shown, so that a real boost pressure is never reset to zero.

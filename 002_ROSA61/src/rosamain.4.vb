@@ -170,15 +170,15 @@ Partial Module RosaMain
 
          ' Soft water always forces pH scaling with acid water on, ignoring gintScaleOpn.
          If gintSoftwater Then 'Soft water flagged
-            oProj.ScalingType = PhScale
+            oProj.ScalingType = cROSAFeed.TypeScaling.Adj_pH
             oProj.ScalingAcidWater = True
          Else
             ' 0 selects low scaling and any other value selects high.
             Select Case gintScaleOpn
                Case 0
-                  oProj.ScalingType = loScale
+                  oProj.ScalingType = cROSAFeed.TypeScaling.No_Chemical
                Case Else
-                  oProj.ScalingType = hiScale
+                  oProj.ScalingType = cROSAFeed.TypeScaling.Adj_pH
             End Select
             oProj.ScalingAcidWater = gintScaleCalcOk
          End If
