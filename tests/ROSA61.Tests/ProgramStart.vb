@@ -19,14 +19,13 @@ Public Class ProgramStart
     Public ReadOnly Form As frmMain
 
     Public Sub New()
-        Dim sFrom As String = Path.GetDirectoryName(GetType(ProgramStart).Assembly.Location)
+        Dim sFrom As String = Path.GetDirectoryName(New Uri(GetType(ProgramStart).Assembly.CodeBase).LocalPath)
         For Each sName As String In {"ROSACFG.ROSADB", "ROSAProjectv2.xdr", "ROSACFGv2.xdr", "Rosa.bin", "logo.html", "EVATemplate.xls",
                                      "ROSADetailedEN.xslt", "ROSAOverviewEN.xslt", "ROSADetailedZH.xslt", "ROSAOverviewZH.xslt", "ROSADetailedES.xslt", "ROSAOverviewES.xslt",
                                      "temp", "MyProjects", "WaterLibrary", "Rosa61.log", "CalcEngine.Log", "ROSAResults.xml", "img.gif"}
             Dim sTo As String = Path.Combine(Application.StartupPath, sName)
-            If File.Exists(sTo) OrElse Directory.Exists(sTo) Then Continue For
-            colAdded.Add(sTo)
-            If File.Exists(Path.Combine(sFrom, sName)) Then File.Copy(Path.Combine(sFrom, sName), sTo)
+            If Not File.Exists(sTo) AndAlso Not Directory.Exists(sTo) Then colAdded.Add(sTo)
+            If File.Exists(Path.Combine(sFrom, sName)) Then File.Copy(Path.Combine(sFrom, sName), sTo, True)
         Next
 
         Dim oMain As New Threading.Thread(AddressOf RosaMain.Main)
