@@ -381,8 +381,10 @@ EH:
             ' The buffer holds 260 characters, the path length limit, and the call writes a path
             ' ended by a null character.
             Dim sBuffer As String = New String(Chr(0), 260)
-            ' CSIDL_FLAG_CREATE asks the shell to create the folder if it is missing.
-            nReturnVal = SHGetFolderPath(0, CSIDL_PERSONAL Or CSIDL_FLAG_CREATE, 0, SHGFP_TYPE_CURRENT, sBuffer)
+            ' The shell's SHGetFolderPath is there on Windows only: the framework gives the same
+            ' folder, created if it is missing (CSIDL_FLAG_CREATE), on every system.
+            sBuffer = Environment.GetFolderPath(Environment.SpecialFolder.Personal, Environment.SpecialFolderOption.Create) & vbNullChar
+            nReturnVal = S_OK
             ' A result not listed here leaves the return value as Nothing.
             Select Case nReturnVal
                 Case S_OK

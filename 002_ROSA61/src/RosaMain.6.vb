@@ -201,7 +201,7 @@ Partial Module RosaMain
         objItem.WaterFed.TDS.Unit_Index = intCon
         objItem.WaterFed.Pressure.Unit_Index = oProj.Press_Unit_Idx
         objItem.WaterFed.Pressure.Unit = strpUnit 'Pressure unit already set
-        objItem.WaterFed.Flow.Value = gvarFeedGPM(0)
+        objItem.WaterFed.Flow.Value = gvarFeedGPM(1)
         objItem.WaterFed.Flow.Unit = strFlow
         objItem.WaterFed.Flow.Unit_Index = oProj.Flow_Unit_Idx
         'Added 4/17/18 to start water type data structure
@@ -427,9 +427,7 @@ Partial Module RosaMain
         'Add Scaling value
         priAssignScalingData2Object(objItem)
 
-        ' Per-pass arrays use two index bases. gvarRecov, gvarFeedGPM, gvarFeedTDS, gvarPermFlow
-        ' and gvarComPac are read at intPass - 1, while gvarAreaTot, gvarPStart, gvarPout,
-        ' gintFeedPress, gintExitPress and gintNumArray are read at the pass number.
+        ' Per-pass arrays are read at the pass number, as GlobalInit fills them.
         For intPass = 1 To glngNumberOfPasses
             objPass.ID = intPass
             objPass.PassNum = intPass
@@ -446,7 +444,7 @@ Partial Module RosaMain
             If IsDBNull(gvarAreaTot) = False Then objPass.TotalArea.Value = gvarAreaTot(intPass)
             objPass.TotalArea.Unit_Index = intAarea
             objPass.TotalArea.Unit = strTemp
-            intEmpty = intPass - 1
+            intEmpty = intPass
             ' Recovery is imported as a percentage, so 75 becomes 0.75.
             objPass.Recovery = gvarRecov(intEmpty) / 100
             ' The system feed and permeate flows are overwritten on each pass, so the values of

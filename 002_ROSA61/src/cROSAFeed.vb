@@ -179,7 +179,7 @@ L0:
             ' 100% makes it negative.
             dblRe = 1 / (1 - oP.ScalingRecovery)
 
-            If (oP.RO_System.Passes.Item(1).SideStream > 0) And (oP.RO_System.Passes.Count = 1) Then
+            If (oP.RO_System.Passes.Item(1).SideStream > 0) And (oP.RO_System.Passes.Count = 2) Then
                 dblRe = oP.RO_System.feed_stream.Flow.Value / (oP.RO_System.feed_stream.Flow.Value - oP.RO_System.permeate_stream.Flow.Value - (oP.RO_System.Passes.Item(2).Concentrate_Stream.Flow.Value - oP.RO_System.Passes.Item(1).SideStream))
             End If
 

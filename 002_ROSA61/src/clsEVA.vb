@@ -58,16 +58,16 @@ Public Class clsEVA
 			strExcel = System.Windows.Forms.Application.StartupPath & "\EVATemplate.xls"
 			objExcel.Workbooks.Open(CStr(strExcel))
 			strExcel = objExcel.GetSaveAsFilename(strResult & "\MyEVADocument.xls", , , "Enter a file name for your new EVA document")
-			If strExcel <> "" Then objExcel.ActiveWorkbook.SaveAs((strExcel))
+			If TypeOf strExcel Is String Then objExcel.ActiveWorkbook.SaveAs((strExcel))
 			' The template is closed so the copy saved under the new name is the one reopened
 			' below as the active workbook.
 			objExcel.ActiveWorkbook.Close()
 		Else
 			strExcel = objExcel.GetOpenFilename("Excel Files (*.xls),*.xls", , "Locate the ROSA Element Value Analysis Spreadsheet")
 		End If
-		' An empty name means no file was chosen. Excel is still shut down and the function
-		' returns True.
-		If Not strExcel = "" Then
+		' Excel answers False instead of a name when no file was chosen. Excel is still shut down
+		' and the function returns True.
+		If TypeOf strExcel Is String Then
 			System.Windows.Forms.Application.DoEvents()
 			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 			objExcel.Workbooks.Open(CStr(strExcel))

@@ -120,7 +120,7 @@ L0:
                     objProjItem.Dosing_Chem.RName = ""
                 End If
                 objProjItem.ScalingMembrane = CShort(X.SelectSingleNode("Scaling_Membrane").InnerText)
-                objProjItem.ScalingAcidWater = CBool(IIf(X.SelectSingleNode("Scaling_Feed_Acid").InnerText <> "0", True, False))
+                objProjItem.ScalingAcidWater = CBool(X.SelectSingleNode("Scaling_Feed_Acid").InnerText)
                 objProjItem.WaterFed.Flow.Value = CDbl(X.SelectSingleNode("Feed_Flow").InnerText)
                 objProjItem.SmallCommercial = CShort(X.SelectSingleNode("SmallCommercial").InnerText)
                 If X.SelectSingleNode("EnablePWTdP") Is Nothing Then
@@ -152,7 +152,7 @@ L0:
                 objProjItem.WaterFed.Temperature.Unit_Index = objProject.Temperature_Unit
                 cState.nTemperatureUnitIndex = objProject.Temperature_Unit
 
-                objProjItem.WaterFed.Temperature.Unit = getUnitDesc(objProject.Flow_Unit_Idx, goTempUnit)
+                objProjItem.WaterFed.Temperature.Unit = getUnitDesc(objProject.Temperature_Unit, goTempUnit)
                 cState.sTemperatureUnit = objProjItem.WaterFed.Temperature.Unit
                 objProjItem.WaterFed.Temperature.Value = CDbl(X.SelectSingleNode("Temperature").InnerText)
                 cState.dTemperature = objProjItem.WaterFed.Temperature.Value
@@ -355,7 +355,7 @@ L0:
                         objPass.feed_stream.WaterType_ID = 1
                         objPass.feed_stream.Water_Type = GetDescName(goWaterType, 1)
                     End If
-                    objPass.TotalArea.Value = CDbl(CBool(XPass.SelectSingleNode("TotalArea").InnerText))
+                    objPass.TotalArea.Value = CDbl(XPass.SelectSingleNode("TotalArea").InnerText)
                     objPass.feed_stream.Flow.Value = CDbl(XPass.SelectSingleNode("Feed_Flow").InnerText)
                     objPass.permeate_stream.Flow.Value = CDbl(XPass.SelectSingleNode("Perm_Flow").InnerText)
                     ' The concentrate is feed minus permeate. For example, 100 - 75 gives 25.

@@ -374,7 +374,7 @@ L0:
             xElement.AppendChild(xNode)
             '   Add concentrate ratio
             xNode = xDoc.CreateElement("Conc_Ratio")
-            xNode.InnerText = CStr(oPass.Pump.Set_Point.Value)
+            xNode.InnerText = CStr(oPass.Conc_Ratio)
             xElement.AppendChild(xNode)
             '   Add permeate flow
             xNode = xDoc.CreateElement("Perm_Flow")

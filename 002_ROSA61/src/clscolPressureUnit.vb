@@ -56,7 +56,7 @@ Public Class c1PD
         If bRecirc Then AddP1Recirc()
         If bPhAdj Then AddP1PH(sDosingChem)
 
-        bm.Save(Application.StartupPath & "\img.gif", System.Drawing.Imaging.ImageFormat.Gif)
+        bm.Save(System.IO.Path.Combine(Application.StartupPath, "img.gif"), System.Drawing.Imaging.ImageFormat.Gif)
     End Sub
     Private Sub P1()
         Dim sz As SizeF = g.MeasureString("Pass 1", bigF)
@@ -291,7 +291,7 @@ Public Class c2PD
         End If
         If bP2C_P2F Then AddP2C_P2F()
 
-        bm.Save(Application.StartupPath & "\img.gif", System.Drawing.Imaging.ImageFormat.Gif)
+        bm.Save(System.IO.Path.Combine(Application.StartupPath, "img.gif"), System.Drawing.Imaging.ImageFormat.Gif)
     End Sub
     Private Sub P2()
         Dim sz As SizeF = g.MeasureString("Pass 1", bigF)

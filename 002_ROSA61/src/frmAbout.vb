@@ -14,9 +14,9 @@ Public Class frmAbout
         lblRelDate.Text = cState.sReleaseDate
         lblDB.Text = "ConfigDB: " & cState.sConfigDB
         lblUserName.Text = "User: " & Environment.UserName()
-        ' The OS string begins "Microsoft Windows", so "NT" never sits at index 0. When there is
-        ' no match, the domain, machine and culture labels keep their designer text.
-        If Environment.OSVersion.ToString.IndexOf("NT") > 0 Then
+        ' Only Windows 9x/ME (the Win32Windows platform) lacks these; there the domain, machine
+        ' and culture labels keep their designer text.
+        If Environment.OSVersion.Platform <> PlatformID.Win32Windows Then
             ' Domain is not available on 9X/ME
             lblDomain.Text = "Domain: " & Environment.UserDomainName
             lblMachineName.Text = "Machine: " & Environment.MachineName

@@ -595,7 +595,7 @@ ErrHandler:
             lblConfigFeedPressUnit.Enabled = True
 
             PrintLine(LogFile, "Pass 1 entered.")
-            FillElementTypes(oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(1).feed_stream.ID, "rbCurrentPass2")
+            FillElementTypes(oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(1).feed_stream.WaterType_ID, "rbCurrentPass2")
             PassConfigControls(False, "rbCurrentPass1_Click")
 
             PassChange()
@@ -623,7 +623,7 @@ ErrHandler:
             End If
 
             PrintLine(LogFile, "Pass 2 entered.")
-            FillElementTypes(oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(2).feed_stream.ID, "rbCurrentPass2")
+            FillElementTypes(oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(2).feed_stream.WaterType_ID, "rbCurrentPass2")
             PassConfigControls(True, "rbCurrentPass2_Click")
 
             PassChange()

@@ -418,9 +418,9 @@ errHandler:
         sUnits = oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(1).feed_stream.Flow.Unit
 
         ' Values show two decimals, e.g. 75 gives "75.00%".
-        lblSysRecoveryData.Text = gvarRecov(0).ToString("0.00") & "%"
-        lblSysFeedFlowData.Text = gvarFeedGPM(0).ToString("0.00") & " " & sUnits
-        lblSysPermFlowData.Text = gvarPermFlow(0).ToString("0.00") & " " & sUnits
+        lblSysRecoveryData.Text = gvarRecov(1).ToString("0.00") & "%"
+        lblSysFeedFlowData.Text = gvarFeedGPM(1).ToString("0.00") & " " & sUnits
+        lblSysPermFlowData.Text = gvarPermFlow(1).ToString("0.00") & " " & sUnits
 
 
         ' Set default order of data.

@@ -319,7 +319,7 @@ ErrHandler:
 								cnstCACO3 = IonT.IonTable.Rows(iSolId)("COL_MAT_PPM_CACO3")
 								' Text equal to the stored snapshot means no edit, so the row is
 								' skipped. Ions with CACO3_Factor 0 are ignored.
-								If Trim(IonT.IonTable.Rows(iSolId)("COL_MAT_PPM_CACO3")) = Trim(mstrppMCaCO3(iSolId)) Then Exit For
+								If Trim(IonT.IonTable.Rows(iSolId)("COL_MAT_PPM_CACO3")) = Trim(mstrppMCaCO3(i)) Then Exit For
 								' Example, Ca with charge 2 and WM 40.08: 50 × 2 / 40.08 = 2.495,
 								' so 100 ppm as CaCO3 gives 40.08 mg/L.
 								cnsteqconc = (50 * Math.Abs(o.Impurities.Item(i).Component.Charge)) / o.Impurities.Item(i).Component.WM.Value
@@ -334,7 +334,7 @@ ErrHandler:
 								' 40.08. Neutral species are skipped, which avoids dividing by
 								' zero.
 								dblOHplus = o.Impurities.Item(i).Component.WM.Value / Math.Abs(o.Impurities.Item(i).Component.Charge)
-								If Trim(mstrEqConc(iSolId)) = Trim(IonT.IonTable.Rows(iSolId)("COL_MAT_CONC_MEGL")) Then Exit For
+								If Trim(mstrEqConc(i)) = Trim(IonT.IonTable.Rows(iSolId)("COL_MAT_CONC_MEGL")) Then Exit For
 								If IsNumeric(IonT.IonTable.Rows(iSolId)("COL_MAT_CONC_MEGL")) Then
 									cnstCACO3 = IonT.IonTable.Rows(iSolId)("COL_MAT_CONC_MEGL")
 									IonConc = cnstCACO3 * dblOHplus

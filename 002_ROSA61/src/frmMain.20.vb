@@ -185,7 +185,7 @@ ErrHand:
         EH.LogError(Err, "frmMain:AssignElements")
     End Sub
 
-    Private Sub udFeedStreams_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles udFeedStreams.Click
+    Private Sub udFeedStreams_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles udFeedStreams.Click, udFeedStreams.ValueChanged
         If Not bFormLoaded Then
             Exit Sub
         End If
@@ -248,7 +248,7 @@ ErrHand:
             Call CalcMixTemp(oProject.Item(cState.nCurrentCase))
             Call DisplayFeedingData(True, "frmMain:UpdateFeedStreams")
             cboFeedNo.SelectedIndex = LatestStr - 1
-        ElseIf LatestStr > 1 Then
+        ElseIf udFeedStreams.Value < LatestStr Then
             PrintLine(LogFile, "REMOVING FEED STREAM " & CStr(LatestStr))
             LatestStr = LatestStr - 1
             intStream = oProject.Item(cState.nCurrentCase).WaterFeeds.Count

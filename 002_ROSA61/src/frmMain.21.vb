@@ -205,7 +205,7 @@ EH:
                         ' anions 8 give 9, so anions are multiplied by 9/8 and cations by 9/10.
                         oProject.Item(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(iLoop).Concentration.Value = dblConcentration * ((dblCat + DblAn) / 2) / DblAn
                     End If
-                Else
+                ElseIf oProject.Item(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(iLoop).Component.Charge > 0 Then
                     If dblCat > 0 Then
                         oProject.Item(cState.nCurrentCase).WaterFeeds(cState.nCurrentFeed).Impurities(iLoop).Concentration.Value = dblConcentration * ((dblCat + DblAn) / 2) / dblCat
                     End If

@@ -483,8 +483,7 @@ ErrHandler:
                     .permeate_stream.Flow.Value = dblEntry
 
                     ' Which of feed and recovery gets recalculated depends on the order values for
-                    ' this pass. This branch reads index nPassNum - 1, while the Recovery and Feed
-                    ' branches read nPassNum.
+                    ' this pass, kept at index nPassNum - 1.
                     If OrderFeed(nPassNum - 1) > OrderRec(nPassNum - 1) Then
 
                         ' Whether CalcFeedFlag was previously set to 1, 2, or 4,
@@ -510,7 +509,7 @@ ErrHandler:
                     .Recovery = dblEntry
 
                     'If calculation flags dictate permeate flow be constant, then
-                    If OrderFeed(nPassNum) > OrderFlux(nPassNum) Then
+                    If OrderFeed(nPassNum - 1) > OrderFlux(nPassNum - 1) Then
                         'Get the feed flow
                         If .Recovery > 0 Then
                             ' Permeate is kept and feed follows from it. With permeate 60 and
@@ -523,14 +522,14 @@ ErrHandler:
                         ' Feed is constant so permeate flow must be changed
                         .permeate_stream.Flow.Value = _
                             .feed_stream.Flow.Value * .Recovery
-                    End If  ' OrderFeed(nPassNum) > OrderFlux(nPassNum)
+                    End If  ' OrderFeed(n-1) > OrderFlux(n-1)
                 Case m_PassOpt.feed
 
                     .feed_stream.Flow.Value = dblEntry
 
                     ' If the permeate flux and recovery are constant, then changing
                     ' the feed will change the permeate stream
-                    If OrderFlux(nPassNum) > OrderRec(nPassNum) Then
+                    If OrderFlux(nPassNum - 1) > OrderRec(nPassNum - 1) Then
                         ' Recovery is kept, so permeate scales with the new feed. With feed 200
                         ' and recovery 0.75, permeate becomes 150.
                         .permeate_stream.Flow.Value = _

@@ -389,7 +389,7 @@ ErrHandler:
             ' between it and the last dot. For example, C:\Proj\Plant A.rosa gives the folder
             ' C:\Proj and the name Plant A.
             nLen = CType(SaveFileDialog1.FileName.Length, Short)
-            nIdx = CType(SaveFileDialog1.FileName.LastIndexOf("\"), Short)
+            nIdx = CType(SaveFileDialog1.FileName.LastIndexOf(IO.Path.DirectorySeparatorChar), Short)
             sFile = SaveFileDialog1.FileName.Substring(0, nIdx) 'get only the path
             cState.sCurrentTargetFolder = sFile
             nIdx = CType(nIdx + 1, Short)
@@ -406,6 +406,8 @@ ErrHandler:
             If bGoodSave = True And RosaMain.EH.colMsg.Count = 0 Then
                 System.Windows.Forms.MessageBox.Show(oProject.Proj_Name & " has been saved.", "Rosa File Manager", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
                 cState.bHasChanged = False
+                cState.sCurrentFileName = SaveFileDialog1.FileName
+                oProject.bHasBeenSaved = True
             Else
                 System.Windows.Forms.MessageBox.Show("A problem occurred saving your project. Refer to Rosa.log file for details.", "Rosa File Manager", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Exclamation)
             End If
@@ -485,7 +487,7 @@ ErrHandler:
             ResetUI()
 
             sFile = OpenFileDialog1.FileName
-            nIdx = CType(sFile.LastIndexOf("\"), Short)
+            nIdx = CType(sFile.LastIndexOf(IO.Path.DirectorySeparatorChar), Short)
             sFile = sFile.Substring(0, nIdx)
             ' The target folder is updated even when loading fails.
             cState.sCurrentTargetFolder = sFile

@@ -23,19 +23,17 @@ Partial Public Class frmMain
         '4.0.0.1(4) - Added clsEventHandler calls ---
         PrintLine(RosaMain.LogFile, "frmMain:OpenByIcon")
 
-        ' The command line is expected to carry the quoted exe path and then the quoted project
-        ' path. For "C:\R\app.exe" "D:\P\x.rsd", the +5 skips .exe plus its closing quote,
-        ' Substring(1) drops the opening quote of the project path, and the last Substring drops
-        ' its closing quote, leaving D:\P\x.rsd. The ".exe" match is case-sensitive.
+        ' The command line carries the exe path and then the project path, each quoted or not.
+        ' For "C:\R\app.exe" "D:\P\x.rsd", the +5 skips .exe plus its closing quote (or the
+        ' space after an unquoted exe path) and the quotes around the project path are trimmed,
+        ' leaving D:\P\x.rsd. The ".exe" match is case-sensitive.
         Dim intIdx As Short = sInPath.IndexOf(".exe")
         Dim sFilePath As String = sInPath.Substring(intIdx + 5)
         sFilePath = sFilePath.TrimStart(" "c)
-        sFilePath = sFilePath.Substring(1)
-        intIdx = sFilePath.Length
-        sFilePath = sFilePath.Substring(0, intIdx - 1)
+        sFilePath = sFilePath.Trim(""""c)
 
         PrintLine(RosaMain.LogFile, " Path=" & sFilePath)
-        intIdx = sFilePath.LastIndexOf("\")
+        intIdx = sFilePath.LastIndexOf(Path.DirectorySeparatorChar)
         ' The folder is everything before the last backslash, without the backslash itself.
         cState.sCurrentTargetFolder = sFilePath.Substring(0, intIdx)
         PrintLine(RosaMain.LogFile, " cState.sCurrentTargetFolder=" & cState.sCurrentTargetFolder)

@@ -77,6 +77,11 @@ Partial Public Class frmMain
                 PrintLine(RosaMain.LogFile, " User chose to not carry over water data.")
                 Call GlobalInit()
                 bCases = RosaMain.AssignVariables2Object(oProject, False, False)
+                ' That call also sets the project's name and analyzer from Rosa.bin; the screen's
+                ' are kept.
+                oProject.Proj_Name = txtProjectName.Text
+                oProject.Analyzer.PersonName = txtName.Text
+                oProject.Analyzer.Company = txtCompany.Text
 
                 ' The case just built is taken to be the highest-numbered one.
                 cState.nCurrentCase = CShort(Me.oProject.Item(Me.oProject.GetMaxCaseNum()).ItemNum)
@@ -270,7 +275,6 @@ ErrHandler:
             ' These fixed bounds undo the stretched layout set in btnAddCase_Click once there
             ' are nine or fewer cases.
             Me.CaseBar.Top = 48
-            Me.CaseBar.Left = 744
             Me.CaseBar.Height = 208
             Me.CaseBar.Width = 45
             ' Shows rbCase1 up to the new last case. With a single case none are shown here.

@@ -179,6 +179,7 @@ LocalErrHandler:
         Me.TabControl1.SelectedTab = TabPage1
 
         btnAddCase.Enabled = True
+        btnDeleteCase.Enabled = False
         mnuConvUtil.Enabled = False
         mnuSave.Enabled = True
         StatusBarPanel3.Text = RosaMain.FcnStr(Globalization.CultureInfo.CurrentCulture.Name, "Ready...")

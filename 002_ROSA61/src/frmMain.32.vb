@@ -266,6 +266,8 @@ ErrHandler:
                         oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dSiO2
                     Case "H3BO3"
                         oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = cWaterProfile.dH3BO3
+                    Case "H2BO3"
+                        oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value = 0
                 End Select
             Next
 
@@ -335,6 +337,7 @@ ErrHandler:
                 Case "SO4" : cWaterProfile.dSO4 = oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
                 Case "SIO2" : cWaterProfile.dSiO2 = oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
                 Case "H3BO3" : cWaterProfile.dH3BO3 = oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
+                Case "H2BO3" : cWaterProfile.dH3BO3 += oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed).Impurities(i).Concentration.Value
             End Select
         Next
         ' The flag is set before the dialog opens so frmWaterLib sees a filled profile it can
