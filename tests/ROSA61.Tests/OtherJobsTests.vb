@@ -41,47 +41,11 @@ Public Class OtherJobsTests
     End Function
 
     ''' <summary>
-    ''' Calls a procedure of the main window that opens modal windows: message boxes are answered OK
-    ''' and their texts returned, every other modal window is handed to oAnswer on its own thread.
+    ''' Calls a procedure of the main window: message boxes are answered OK and their texts
+    ''' returned, every other modal window is handed to oAnswer.
     ''' </summary>
     Private Function CallAnswering(ByVal oAnswer As Action(Of Form), ByVal sName As String, ParamArray aArgs() As Object) As List(Of String)
-        Dim colTexts As New List(Of String)
-        Dim colSeen As New List(Of Form)
-        Dim bDone As Boolean
-        Dim oError As Exception = Nothing
-        oStart.Form.BeginInvoke(Sub()
-                                    Try
-                                        GetType(frmMain).GetMethod(sName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(oStart.Form, aArgs)
-                                    Catch ex As Exception
-                                        oError = ex
-                                    End Try
-                                    bDone = True
-                                End Sub)
-        Dim oText As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-        Dim dtEnd As Date = Now.AddSeconds(60)
-        Do Until bDone OrElse oError IsNot Nothing OrElse Now > dtEnd
-            Threading.Thread.Sleep(100)
-            For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                If f.Visible AndAlso f.Modal AndAlso f IsNot oStart.Form AndAlso Not colSeen.Contains(f) Then
-                    colSeen.Add(f)
-                    If f.GetType() Is oText.DeclaringType Then
-                        colTexts.Add(CStr(oText.GetValue(f)))
-                        f.BeginInvoke(Sub() f.DialogResult = DialogResult.OK)
-                    Else
-                        f.BeginInvoke(Sub()
-                                          Try
-                                              oAnswer(f)
-                                          Catch ex As Exception
-                                              oError = ex
-                                          End Try
-                                      End Sub)
-                    End If
-                End If
-            Next
-        Loop
-        If oError IsNot Nothing Then Throw oError
-        Assert.True(bDone, "still running after: " & String.Join(" | ", colTexts))
-        Return colTexts
+        Return oStart.Answering({DialogResult.OK}, Sub() GetType(frmMain).GetMethod(sName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(oStart.Form, aArgs), oAnswer)
     End Function
 
     ''' <summary>

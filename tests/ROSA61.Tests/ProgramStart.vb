@@ -74,27 +74,46 @@ Public Class ProgramStart
     ''' answers in turn (then with the last one) and returns their texts.
     ''' </summary>
     Public Function CallAnswering(ByVal aAnswers() As DialogResult, ByVal sName As String, ParamArray aArgs() As Object) As List(Of String)
+        Return Answering(aAnswers, Sub() GetType(frmMain).GetMethod(sName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Form, aArgs))
+    End Function
+
+    ''' <summary>
+    ''' Runs work on the program's thread as CallAnswering does; every modal window other than a
+    ''' message box is handed to oOther on its own thread.
+    ''' </summary>
+    Public Function Answering(ByVal aAnswers() As DialogResult, ByVal oWork As Action, Optional ByVal oOther As Action(Of Form) = Nothing) As List(Of String)
         Dim colTexts As New List(Of String)
+        Dim colSeen As New List(Of Form)
         Dim bDone As Boolean
         Dim oError As Exception = Nothing
         Form.BeginInvoke(Sub()
                              Try
-                                 GetType(frmMain).GetMethod(sName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Form, aArgs)
+                                 oWork()
                              Catch ex As Exception
                                  oError = ex
                              End Try
                              bDone = True
                          End Sub)
-        Dim oField As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim oText As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
         Dim dtEnd As Date = Now.AddSeconds(60)
         Do Until bDone OrElse Now > dtEnd
             Threading.Thread.Sleep(100)
             For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                If f.GetType() Is oField.DeclaringType AndAlso f.Visible Then
-                    colTexts.Add(CStr(oField.GetValue(f)))
-                    Dim nAnswer As DialogResult = aAnswers(Math.Min(colTexts.Count, aAnswers.Length) - 1)
-                    f.Invoke(Sub() f.DialogResult = nAnswer)
-                    Threading.Thread.Sleep(100)
+                If f.Visible AndAlso f.Modal AndAlso f IsNot Form AndAlso Not colSeen.Contains(f) Then
+                    colSeen.Add(f)
+                    If f.GetType() Is oText.DeclaringType Then
+                        colTexts.Add(CStr(oText.GetValue(f)))
+                        Dim nAnswer As DialogResult = aAnswers(Math.Min(colTexts.Count, aAnswers.Length) - 1)
+                        f.BeginInvoke(Sub() f.DialogResult = nAnswer)
+                    ElseIf oOther IsNot Nothing Then
+                        f.BeginInvoke(Sub()
+                                          Try
+                                              oOther(f)
+                                          Catch ex As Exception
+                                              oError = ex
+                                          End Try
+                                      End Sub)
+                    End If
                 End If
             Next
         Loop

@@ -27,35 +27,10 @@ Public Class SystemReportTests
 
     ''' <summary>
     ''' Runs work on the program's thread, answers each message box it shows with OK and returns
-    ''' their texts, as ProgramStart.CallAnswering does for a named procedure.
+    ''' their texts.
     ''' </summary>
     Private Function Answering(ByVal oWork As Action) As List(Of String)
-        Dim colTexts As New List(Of String)
-        Dim bDone As Boolean
-        Dim oError As Exception = Nothing
-        oStart.Form.BeginInvoke(Sub()
-                                    Try
-                                        oWork()
-                                    Catch ex As Exception
-                                        oError = ex
-                                    End Try
-                                    bDone = True
-                                End Sub)
-        Dim oField As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-        Dim dtEnd As Date = Now.AddSeconds(60)
-        Do Until bDone OrElse Now > dtEnd
-            Threading.Thread.Sleep(100)
-            For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                If f.GetType() Is oField.DeclaringType AndAlso f.Visible Then
-                    colTexts.Add(CStr(oField.GetValue(f)))
-                    f.Invoke(Sub() f.DialogResult = DialogResult.OK)
-                    Threading.Thread.Sleep(100)
-                End If
-            Next
-        Loop
-        If oError IsNot Nothing Then Throw oError
-        Assert.True(bDone, "still running after the message boxes: " & String.Join(" | ", colTexts))
-        Return colTexts
+        Return oStart.Answering({DialogResult.OK}, oWork)
     End Function
 
     ''' <summary>
