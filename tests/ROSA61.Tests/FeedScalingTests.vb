@@ -29,7 +29,7 @@ Public Class FeedScalingTests
     End Sub
 
     Private Function Case1() As cROSAProjItem
-        Return CType(GetType(frmMain).GetField("oProject", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oStart.Form), cROSAProject)(1)
+        Return oStart.Project()(1)
     End Function
 
     Private Shared Function Conc(ByVal oW As cWater, ByVal sIon As String) As Double

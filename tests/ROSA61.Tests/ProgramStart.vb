@@ -61,6 +61,13 @@ Public Class ProgramStart
     End Sub
 
     ''' <summary>
+    ''' The main window's project.
+    ''' </summary>
+    Public Function Project() As cROSAProject
+        Return CType(GetType(frmMain).GetField("oProject", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Form), cROSAProject)
+    End Function
+
+    ''' <summary>
     ''' Calls one of the main window's own procedures, e.g. a menu's Click handler, on its thread.
     ''' </summary>
     Public Function [Call](ByVal sName As String, ParamArray aArgs() As Object) As Object

@@ -24,7 +24,7 @@ Public Class ProjectTests
     End Sub
 
     Private Function Project() As cROSAProject
-        Return CType(GetType(frmMain).GetField("oProject", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oStart.Form), cROSAProject)
+        Return oStart.Project()
     End Function
 
     ''' <summary>

@@ -18,7 +18,7 @@ Public Class SystemReportTests
     End Sub
 
     Private Function Item() As cROSAProjItem
-        Return CType(GetType(frmMain).GetField("oProject", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oStart.Form), cROSAProject)(cState.nCurrentCase)
+        Return oStart.Project()(cState.nCurrentCase)
     End Function
 
     Private Function Sys() As cROSASys
