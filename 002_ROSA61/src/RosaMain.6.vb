@@ -322,7 +322,7 @@ Partial Module RosaMain
                 Exit For
             End If
 
-            objStream = objItem.WaterFeeds.Stream
+            objStream = New cWater("modRosaMain:AssignVariables2Object")
             objStream.FeedNum = intN + 1
             objStream.WaterType_ID = priConvWatype(gintMFWaType(intN))
             objStream.Water_Type = goRosa.GetDescName(goWaterType, objStream.WaterType_ID)

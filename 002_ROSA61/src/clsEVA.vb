@@ -95,7 +95,7 @@ Public Class clsEVA
 					For Each oS In oSP.Stages
 						' Only vessel 1 of each stage is read, so the element name and the count
 						' in brackets are per-vessel values for the whole stage.
-						strElements = strElements & oS.PressureVessels(CStr(1)).Elements.Item(1).ProdName & " (" & oS.PressureVessels(CStr(1)).Num_Elements & ") "
+						strElements = strElements & oS.PressureVessels(CStr(1)).Elements.Item(1).ProdName & " (" & oS.PressureVessels(CStr(1)).Elements.Count & ") "
 						nPVs = oS.Num_PVs + nPVs
 						' This assumes every vessel in a stage holds as many elements as vessel 1.
 						' For example, 6 elements times 8 vessels gives 48.

@@ -62,7 +62,7 @@ Partial Public Class frmMain
             ' the model.
             If dNewFluxinGFD <= 0 Then
                 MsgBox("Permeate flux must be a positive value.")
-                txtConfigPermFlux.Text = getFormatedNum(oProject(CStr(nCurrentCase)).RO_System.Passes(nCurrentPass).permeate_stream.Flow.Value * oProject(CStr(nCurrentCase)).RO_System.Passes(nCurrentPass).TotalArea.Value)
+                txtConfigPermFlux.Text = Format(oProject(CStr(nCurrentCase)).RO_System.Passes(nCurrentPass).Ave_Flux.Value, "0.00")
                 Exit Sub
             Else
                 dNewFlow = dNewFluxinGFD * dTotalArea

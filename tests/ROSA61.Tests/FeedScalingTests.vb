@@ -270,6 +270,9 @@ Public Class FeedScalingTests
         oStart.Call("btnCalScaleConc_Click", Nothing, EventArgs.Empty)
         Assert.InRange(o.Fed_Adjusted.pH, 5.0, 7.5)
         Assert.Equal("0.000", ScalingCell("LSI", "COL_SCALE_REJECT"))
+        ' The search for the target works on water of its own: the feed keeps what was entered.
+        Assert.Equal(7.6, o.WaterFeeds(1).pH)
+        Assert.Equal(250, Conc(o.WaterFeeds(1), "HCO3"), 3)
     End Sub
 
     <Fact>

@@ -23,7 +23,7 @@ Public Class OtherJobsTests
         ' Main runs the program in the user's culture; the code handed to its thread carries the
         ' culture of the thread that hands it on.
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(clsAppRegistry.GetUILanguage())
-        oStart.CallAnswering({DialogResult.No}, "mnuNew_Click", Nothing, EventArgs.Empty)
+        oStart.CallAnswering({DialogResult.OK}, "mnuNew_Click", Nothing, EventArgs.Empty)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -32,7 +32,7 @@ Public Class OtherJobsTests
             SaveSetting("ROSA7", "UserInfo", aSettings(i, 0), aSettings(i, 1))
         Next
         oStart.Call("GetRegistryInfo")
-        oStart.CallAnswering({DialogResult.No}, "mnuNew_Click", Nothing, EventArgs.Empty)
+        oStart.CallAnswering({DialogResult.OK}, "mnuNew_Click", Nothing, EventArgs.Empty)
         Threading.Thread.CurrentThread.CurrentCulture = oCulture
     End Sub
 
@@ -121,6 +121,20 @@ Public Class OtherJobsTests
         File.Delete(sFile)
         File.Delete(sOld)
         Assert.Equal(0, EH.colMsg.Count)
+    End Sub
+
+    <Fact>
+    Public Sub EvaCountsTheElementsOfAStageAddedWithTheSpinnerInACaseCarriedOver()
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), "OtherJobsTests.xls")
+        File.Delete(sFile)
+        oStart.Answering({DialogResult.OK}, Sub() oStart.Form.udStagesInPass.Value = 2)
+        oStart.CallAnswering({DialogResult.Yes}, "btnAddCase_Click", Nothing, EventArgs.Empty)
+        Calculate()
+        Assert.Empty(CallAnswering(Sub(f) AnswerFile(f, sFile), "mnuEvaNewOne_Click", Nothing, EventArgs.Empty))
+        Dim sName As String = Project()(2).RO_System.Passes(1).Stages(1).PressureVessels(1).Elements(1).ProdName
+        Dim oSheet As Excel.Worksheet = CType(New Excel.ApplicationClass().Workbooks.Open(sFile).Worksheets(1), Excel.Worksheet)
+        Assert.Equal(sName & " (1) " & sName & " (1) ", CStr(oSheet.Range("Element1").Value2))
+        File.Delete(sFile)
     End Sub
 
     <Fact>

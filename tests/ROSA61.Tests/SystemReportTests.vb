@@ -206,6 +206,12 @@ Public Class SystemReportTests
         Type(oStart.Form.txtConfigPermFlux, "10")
         Dim dPerm As Double = Sys().Passes(1).permeate_stream.Flow.Value
         Assert.Equal(10 * Sys().Passes(1).TotalArea.Value / 1440, dPerm, 6)
+        ' A flux that is not positive is refused: the box shows the flux again, and leaving it
+        ' changes no flow.
+        Assert.Equal({"Permeate flux must be a positive value."}, Type(oStart.Form.txtConfigPermFlux, "0"))
+        Assert.Equal("10.00", oStart.Form.txtConfigPermFlux.Text)
+        Type(oStart.Form.txtConfigPermFlux, oStart.Form.txtConfigPermFlux.Text)
+        Assert.Equal(dPerm, Sys().Passes(1).permeate_stream.Flow.Value, 6)
         Type(oStart.Form.txtConfigRecovery, "50")
         ' (Leaving the permeate box on the way takes the permeate as shown, 0.19.)
         With Sys().Passes(1)
