@@ -222,11 +222,11 @@ lAss_Best_Cp_err:
             FuncMin = OurFunction(Cp)
             FuncTry = 0
             Lambda = 0
-            ' Line search: Cp moves by Difference times 1, 2, 4 and so on while the error does not
-            ' rise, and equal error counts as progress. The first rise restores the previous Cp
-            ' and ends the search. On exit Cptempvalues equals Cp, so the next pass measures only
-            ' the change made by SolveMultiVariableCp.
-            Do Until FuncTry > FuncMin
+            ' Line search: Cp moves by Difference times 1, 2, 4 and so on while the error falls,
+            ' and equal error does not count as progress. The first step that does not lower the
+            ' error restores the previous Cp and ends the search. On exit Cptempvalues equals Cp,
+            ' so the next pass measures only the change made by SolveMultiVariableCp.
+            Do Until Not (FuncTry < FuncMin)
 
                 For k = 0 To NumIonsNotZero - 1
                     Cptempvalues(k) = Cp(k)
@@ -239,7 +239,7 @@ lAss_Best_Cp_err:
                 CorrectImbalance(Cp)
                 FuncTry = OurFunction(Cp)
 
-                If FuncTry > FuncMin Then
+                If Not (FuncTry < FuncMin) Then
                     For j = 0 To NumIonsNotZero - 1
                         Cp(j) = Cptempvalues(j)
                     Next
@@ -453,6 +453,13 @@ lFindConv_err:
             'Running the amoeba method
 
             Call Amoeba(P, Y, NumIonsNotZero, RequiredConvergence)
+            k = 0
+            For n = 1 To NumIonsNotZero
+                If Y(n) < Y(k) Then k = n
+            Next
+            For i = 0 To NumIonsNotZero - 1
+                Cp(i) = P(k, i)
+            Next
 
         End If
         Exit Sub
