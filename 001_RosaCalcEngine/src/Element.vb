@@ -1116,13 +1116,14 @@ errorhandler:
                 'Stored for the second run
                 dStoredCompositeAval = D3
             End If
-            cn.Close()
         End If
+        If cn IsNot Nothing Then cn.Close()
 
         Exit Function
 
 errorhandler:
         EH.colMsg.Add("*Exception in Element:effective_A_value3: " & Err.Description)
+        If cn IsNot Nothing Then cn.Close()
         Exit Function
 
     End Function
