@@ -128,7 +128,7 @@ Public Class Pressure_Vessel
         nTotaflux = mvarElement(1).Permeate_Stream.flow
 
         i = 1
-        CalcPWTPressureDrops(mvarElement(i), mvarPermeate_Stream, EvenStage)
+        CalcPWTPressureDrops(mvarElement(i), mvarPermeate_Stream, EvenStage Or mvarElement.Count = 1)
 
         For i = 2 To mvarElement.Count
 
