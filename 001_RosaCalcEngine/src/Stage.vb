@@ -169,7 +169,7 @@ Public Class Stage
     End Property
 
     ''' <summary>
-    ''' Returns 0 on success, 2 for zero feed flow, or the vessel's status. Statuses 3 and 4 reroute
+    ''' Returns 0 on success, 2 for zero feed flow, -1 after an exception, or the vessel's status. Statuses 3 and 4 reroute
     ''' the stage streams; other codes leave them unchanged.
     ''' </summary>
     Public Function perform_calculations(ByRef ComplexCalc As Boolean) As Short
@@ -235,6 +235,7 @@ Public Class Stage
 
 err_perform_calculations:
         EH.colMsg.Add("*Exception in Stage:perform_calculations: " & Err.Description)
+        perform_calculations = -1
 
     End Function
 
