@@ -346,7 +346,7 @@ ErrHandler:
         'if this is the first time this stream is being used, we need to create an entry for all solutes
         If mvarSolutes.Count = 0 Then
             For i = 1 To feed1_stream.Solute.Count
-                mvarSolutes.Add(feed1_stream.ID, comp, 0)
+                mvarSolutes.Add(feed1_stream.Solute(i).ID, feed1_stream.Solute(i).Component, 0)
             Next
         End If
 
