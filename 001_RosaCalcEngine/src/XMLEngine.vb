@@ -90,6 +90,8 @@ Public Class XMLEngine
         Return EH.colMsg 'return any errors
 ErrorHandler:
         EH.colMsg.Add("*Exception in XMLEngine:RunSystem: " & Err.Description)
+        FileClose(LogFile)
+        Return EH.colMsg
     End Function
     Private Sub ParseSoluteVector(ByRef xNode As System.Xml.XmlNode, ByRef SysObj As ROSystem)
         On Error GoTo ErrorHandler
