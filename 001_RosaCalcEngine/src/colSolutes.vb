@@ -15,7 +15,7 @@ Public Class colSolutes
 
         'set the properties passed into the method
         objNewMember.ID = ID
-        objNewMember.Concentration = 0
+        objNewMember.Concentration = Concentration
 
         ' Component is a class, so every solute built from it refers to the same object.
         objNewMember.Component = ThisComponent
