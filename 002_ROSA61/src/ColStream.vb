@@ -52,7 +52,7 @@ Public Class colStream
 		
 		On Error GoTo Err_Renamed
 		' With an empty key the stream can be reached only by position. Any error in Add, such as
-		' a duplicate key, is swallowed.
+		' a duplicate key, is raised to the caller.
 		If Len(sKey) = 0 Then
 			mCol.Add(objNewMember)
 		Else
@@ -61,6 +61,7 @@ Public Class colStream
 		
 		Exit Function 
 Err_Renamed: 
+		Err.Raise(Err.Number, Err.Source, Err.Description)
 	End Function 
 	
 	Public Sub Remove(ByRef vntIndexKey As Object)
