@@ -155,8 +155,8 @@ Partial Module RosaMain
             If intDelPos = 0 Then
                 TextAfterDelimiter = strSource
             Else
-                ' Only one character past the match is skipped.
-                TextAfterDelimiter = Trim(Mid(strSource, intDelPos + 1))
+                ' The whole delimiter is skipped.
+                TextAfterDelimiter = Trim(Mid(strSource, intDelPos + Len(strDelimiter)))
             End If
         End If
 
