@@ -96,11 +96,11 @@ Partial Module RosaMain
         AddStage2Pass(oP, strProdName)
 
         ' ConvertUnit takes target unit, quantity type, value, source unit and caller. Here a
-        ' plumbing drop of 5 in unit index 1 is expressed in the exit-pressure unit read at
-        ' position intLast.
-        oP.Stages("1").PressDropInPlumbing.Value = goRosa.ConvertUnit(oSys.Passes(intLast).ExitPressure.Unit_Index, cROSAMain.QtyType.PressureUnit, 5, 1, "AddPass2System")
-        oP.Stages("1").PressDropInPlumbing.Unit_Index = oSys.Passes(intLast).ExitPressure.Unit_Index
-        oP.Stages("1").PressDropInPlumbing.Unit = oSys.Passes(intLast).ExitPressure.Unit
+        ' plumbing drop of 5 in unit index 1 is expressed in the new pass's exit-pressure
+        ' unit, which was copied from the last pass when there is one.
+        oP.Stages("1").PressDropInPlumbing.Value = goRosa.ConvertUnit(oP.ExitPressure.Unit_Index, cROSAMain.QtyType.PressureUnit, 5, 1, "AddPass2System")
+        oP.Stages("1").PressDropInPlumbing.Unit_Index = oP.ExitPressure.Unit_Index
+        oP.Stages("1").PressDropInPlumbing.Unit = oP.ExitPressure.Unit
 
         ' This must follow AddStage2Pass, which creates stage "1" with PV "1" and element 1. The
         ' pass fouling factor is taken from that element's membrane.
@@ -108,7 +108,7 @@ Partial Module RosaMain
 
         ' The set point is computed only after the flows, recovery and stages are in place.
         oP.CalcPumpSetPoint()
-        oSys.Passes.Add(oP, "2")
+        oSys.Passes.Add(oP, CStr(intLast + 1))
         oSys.permeate_stream.Flow.Value = oP.permeate_stream.Flow.Value
         ' The division is guarded, so with zero system feed the recovery is left unchanged.
         ' Example: 80 / 100 gives 0.8.
@@ -228,14 +228,16 @@ Err_Hand:
         If intNum <= oS.Passes.Count And oS.Passes.Count > 1 Then
             intInx = CShort(oS.Passes.Count)
             For intCnt = intInx To intNum + 1 Step -1
-                oS.Passes.Remove(intInx)
+                oS.Passes.Remove(intCnt)
             Next intCnt
             intInx = CShort(oS.Passes.Count)
             If intInx > 0 Then
                 oS.permeate_stream.Flow.Value = oS.Passes.Item(intInx).permeate_stream.Flow.Value
                 ' System recovery is last-pass permeate over first-pass feed. Example: 40 / 100
                 ' gives 0.4.
-                oS.Recovery = oS.Passes.Item(intInx).permeate_stream.Flow.Value / oS.Passes.Item(1).feed_stream.Flow.Value
+                If oS.Passes.Item(1).feed_stream.Flow.Value > 0 Then
+                    oS.Recovery = oS.Passes.Item(intInx).permeate_stream.Flow.Value / oS.Passes.Item(1).feed_stream.Flow.Value
+                End If
             End If
         End If
     Exit_Function:
