@@ -394,6 +394,8 @@ EH:
         Dim intTemp As Short
         Dim blnChk As Boolean
         For I = 0 To cbo.Items.Count - 1
+            strTemp = cbo.Items(I).ToString()
+            intTemp = I + 1
             If intTemp > 0 And idx2 > 0 Then
                 If intTemp = idx2 Then
                     blnChk = True
