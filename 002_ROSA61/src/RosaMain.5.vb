@@ -289,9 +289,9 @@ ErrHandler:
                 If nConv > 0 Then
                     oProjItem.RO_System.Passes(i).Convergences(nConv).Out_Destination_Idx = oProjItem.RO_System.ID
                 End If
-            ElseIf i > 1 And i < nPass Then
-                oProjItem.RO_System.Passes(i - 1).Convergences(nConv).Out_Destination_Idx = oProjItem.RO_System.Passes(i).ID
-                oProjItem.RO_System.Passes(i - 1).Convergences(nConv).Out_Destination_type = 111
+            ElseIf nConv > 0 Then
+                oProjItem.RO_System.Passes(i).Convergences(nConv).Out_Destination_Idx = oProjItem.RO_System.Passes(i + 1).ID
+                oProjItem.RO_System.Passes(i).Convergences(nConv).Out_Destination_type = 111
             End If
 
             ' Assign all Stage-vessel combinations for this pass' concentrate Convergence Point
@@ -313,6 +313,7 @@ ErrHandler:
         ' Recirculation and blending are handled once, after every pass has been rebuilt.
         priAssignSysBlendObjects(oProjItem)
 
+        AssignWidgetObjects2Proj = True
         Exit Function
 
 AssignWidget_Err:
