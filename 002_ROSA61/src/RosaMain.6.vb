@@ -75,9 +75,9 @@ Partial Module RosaMain
         Dim intErrCode As Integer
         Dim strHCO3 As String
 
-        ' One stage, one vessel and one element object are created here and reused for every
-        ' stage, vessel and element added in the loops below. objPass is likewise reused for every
-        ' pass.
+        ' One stage, one vessel and one element object are created here and created again for every
+        ' stage, vessel and element added in the loops below. objPass is likewise created again for
+        ' every pass.
         objStage = New cStage
         objPV = New cPV
         objElement = New cElement
@@ -367,7 +367,7 @@ Partial Module RosaMain
                 objStream.TDS.Value = gvarFeedTDS(intN)
                 vTds = vTds + gvarFeedTDS(intN) * objStream.Feeding_Fraction
             End If
-            If IsDBNull(gvarFeedGPM(1)) = False Then objStream.Flow.Value = gvarFeedGPM(intN) * objStream.Feeding_Fraction
+            If IsDBNull(gvarFeedGPM(intN)) = False Then objStream.Flow.Value = gvarFeedGPM(intN) * objStream.Feeding_Fraction
             goRosa.GetWaterImpurityDataXML(objStream, goConfigDB)
 
             '11/05/2007 rewrite code so to use the data read from the state.dat file first, if not use the default values
@@ -399,7 +399,7 @@ Partial Module RosaMain
             objItem.WaterFeeds.Add(objStream, CStr(objStream.FeedNum))
         Next intN
         '3/8/2020 - decided that we should always set the mf data in all relevant cases.
-        objItem.SmallCommercial = SmallCommSys(gintMFWaType(1))
+        objItem.SmallCommercial = SmallCommSys(gintMFWaType(0))
         ' EnterIons is True only when some per-feed concentration was imported.
         objItem.EnterIons = CBool(vConclevel > 0)
 
@@ -429,6 +429,10 @@ Partial Module RosaMain
 
         ' Per-pass arrays are read at the pass number, as GlobalInit fills them.
         For intPass = 1 To glngNumberOfPasses
+            objPass = New cSystemPass
+            goRosa.GetWaterImpurityDataXML(objPass.feed_stream, goConfigDB)
+            goRosa.GetWaterImpurityDataXML(objPass.Concentrate_Stream, goConfigDB)
+            goRosa.GetWaterImpurityDataXML(objPass.permeate_stream, goConfigDB)
             objPass.ID = intPass
             objPass.PassNum = intPass
             objPass.Pass_Name = "Pass " & CStr(intPass)
@@ -479,13 +483,22 @@ Partial Module RosaMain
 
             For intN = 1 To gintNumArray(intPass)
                 intL = intN 'add this line 4/15/2010
-                'objstage as cStage is set before this loop; Now define stage ID
+                objStage = New cStage
+                objPV = New cPV
+                goRosa.GetWaterImpurityDataXML(objPV.feed_stream, goConfigDB)
+                goRosa.GetWaterImpurityDataXML(objPV.Concentrate_Stream, goConfigDB)
+                goRosa.GetWaterImpurityDataXML(objPV.permeate_stream, goConfigDB)
+                goRosa.GetWaterImpurityDataXML(objStage.feed_stream, goConfigDB)
+                goRosa.GetWaterImpurityDataXML(objStage.Concentrate_Stream, goConfigDB)
+                goRosa.GetWaterImpurityDataXML(objStage.permeate_stream, goConfigDB)
+                goRosa.GetWaterImpurityDataXML(objStage.RecircleStream, goConfigDB)
+                'objstage as cStage is set at the start of this loop; Now define stage ID
                 objStage.ID = intL  'Modified 10/24/2007
                 objStage.Stage_Name = "Stage " & CStr(intN)
                 objStage.Num_PVs = gintTubes(intN, intPass)
 
                 objPV.PV_Name = "Pressure Vessel"
-                objStage.PressureVessels.Add(objPV, CStr(intN))
+                objStage.PressureVessels.Add(objPV, "1")
 
                 'i hope 11/26/2014 will solve problem that the pv ID is not assigned.
                 objStage.PressureVessels(1).ID = 1
@@ -507,6 +520,10 @@ Partial Module RosaMain
 
                 For intNE = 1 To gintNumEle(intN, intPass)
                     intElement = intNE 'added 10/11/06
+                    objElement = New cElement
+                    goRosa.GetWaterImpurityDataXML(objElement.feed_stream, goConfigDB)
+                    goRosa.GetWaterImpurityDataXML(objElement.Concentrate_Stream, goConfigDB)
+                    goRosa.GetWaterImpurityDataXML(objElement.permeate_stream, goConfigDB)
                     objElement.ID = intElement
                     objElement.ProdName = goElementProd(1).RName
                     objElement.Membrane.ID = CShort(gvarMemIndex(intN, intPass))
@@ -521,7 +538,7 @@ Partial Module RosaMain
                     If intElement = 1 Then
                         AssignElementDataXML(objElement)
                     Else
-                        'objstage.pressurevessels(1).elements(1) should be objElement because the objElement only applies for the 1st element
+                        'objstage.pressurevessels(1).elements(1) holds the 1st element, the only one loaded from product data
                         CpElements("AssignVariables2Object", objStage.PressureVessels(1).Elements(1), objElement, True)
                     End If
                     '10/19/2009
