@@ -133,7 +133,10 @@ Partial Module RosaMain
                     If astrRecFromPass(idx) < o.Stages.Count Then
                         'do the normal situation of passing the flow to the next stage
                         'always set the source to the next stage equal to the divergence
-                        If o.Stages(CStr(astrRecFromPass(idx) + 1)).Feed_source_type = eStage.concentrate Then
+                        If o.Stages(CStr(astrRecFromPass(idx) + 1)).Feed_source_type = eStage.concentrate Or _
+                            (o.Stages(CStr(astrRecFromPass(idx) + 1)).Feed_source_type = eStage.divergenceOut1 And _
+                            oDiv.Feed_source_type = eStage.divergenceOut1 And _
+                            o.Stages(CStr(astrRecFromPass(idx) + 1)).Feed_source_Idx = oDiv.Feed_source_Idx) Then
                             o.Stages(CStr(astrRecFromPass(idx) + 1)).Feed_source_type = eStage.divergenceOut1
                             o.Stages(CStr(astrRecFromPass(idx) + 1)).Feed_source_Idx = oDiv.ID
 
@@ -540,6 +543,7 @@ ErrHan:
                     oDiv.Out2_Destination_type = eStage.convergence
                     oDiv.Out2_Destination_Idx = 0
                     oDiv.Out2_Stream.Flow.Value = b
+                    oDiv.Out1_Stream.Flow.Value = a - b
                     oDiv.Out1_Destination_Idx = o.RO_System.Passes(count).ID
                     oDiv.Out1_Destination_type = eStage.passFeed
                     intPropType = o.RO_System.Passes(count).Feed_source_type
@@ -555,6 +559,11 @@ ErrHan:
                             ' the pass's former feed, so that is the leg replaced here.
                             ' Feed_source_Idx is used as a position.
                             ocurConv = o.RO_System.Convergences(o.RO_System.Passes(count).Feed_source_Idx)
+                            If ocurConv.Feed1_source_type = eStage.permeate Then
+                                ocursys = o.RO_System.Passes(ocurConv.Feed1_source_Idx)
+                                ocursys.Permeate_Target_Type = eStage.divergence
+                                ocursys.Permeate_Target_Idx = oDiv.ID
+                            End If
                             ocurConv.Feed1_source_type = eStage.divergenceOut1
                             ocurConv.Feed1_source_Idx = oDiv.ID
                         Case eStage.permeate
@@ -591,6 +600,8 @@ ErrHan:
                     oConv.Feed2_source_Idx = o.RO_System.Passes.Item(count).ID
                     oConv.Feed2_source_type = eStage.permeate
                     oConv.Feed2_Stream.Flow.Value = o.RO_System.Passes.Item(count).permeate_stream.Flow.Value
+                    oConv.Feed1_Stream.Flow.Value = oDiv.Out2_Stream.Flow.Value
+                    oConv.CalOutput("modRosaMain:priAssignSysBlendObjects")
                     ' The product convergence mixes the blend (Feed1) with the last pass's
                     ' permeate (Feed2).
                     oConv.Out_Destination_Idx = 1
