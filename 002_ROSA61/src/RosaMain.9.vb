@@ -162,7 +162,7 @@ ErrHandler:
             oConv.ID = i
             oConv.Feed1_source_type = eRosaObjects.ROBJ_PA_RO_SYS_CONCENTRATE
             oConv.Feed1_source_Idx = o.RO_System.Passes.Item(i).ID
-            oConv.Feed1_Stream.Flow.Value = o.RO_System.Concentrate_Stream.Flow.Value
+            oConv.Feed1_Stream.Flow.Value = o.RO_System.Passes.Item(i).Concentrate_Stream.Flow.Value
             oConv.Feed2_source_type = eRosaObjects.ROBJ_PA_RO_SYS_CONCENTRATE
             ' Provisional. The call for pass i + 1 replaces Feed2 with that pass's ID and
             ' concentrate flow.
@@ -289,8 +289,8 @@ ErrHandler:
                 oTarget.Recovery = oTarget.permeate_stream.Flow.Value / oTarget.feed_stream.Flow.Value
             End If
         End If
-        ' Uses the source feed flow, e.g. 100 - 75 = 25.
-        oTarget.Concentrate_Stream.Flow.Value = oSrc.feed_stream.Flow.Value - oTarget.permeate_stream.Flow.Value
+        ' Uses the target feed flow, e.g. 100 - 75 = 25.
+        oTarget.Concentrate_Stream.Flow.Value = oTarget.feed_stream.Flow.Value - oTarget.permeate_stream.Flow.Value
         If Not blnNoPassData Then
             iCnt = oTarget.Passes.Count
             ' Existing target passes are overwritten in place, and missing ones are added under
