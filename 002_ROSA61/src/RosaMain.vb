@@ -191,8 +191,8 @@ Module RosaMain
         'Disallow installation on root drive of h:
 		Dim iBS As Short, iCmdLine As Short
         Dim sCmdLine As String
-		sCmdLine = Environment.CommandLine
-		' Counts every backslash in the whole command line, arguments included. Exactly one means
+		sCmdLine = Application.ExecutablePath
+		' Counts every backslash in the executable's full path. Exactly one means
 		' the executable sits directly under a drive root, e.g. C:\App.exe.
 		For iBS = 0 To sCmdLine.Length - 1
 			If sCmdLine.Chars(iBS) = "\" Then iCmdLine = iCmdLine + 1
@@ -329,6 +329,13 @@ Module RosaMain
 ' Any startup error is logged, reported, and then ends the process. The application never
 ' continues after a failed start.
 EHandler:
+        ' The log itself may be what failed to open, so the writes below may fail too. Each On Error
+        ' clears Err, so the error is kept and put back for the log.
+        Dim lStartErr As Integer = Err.Number, sStartErr As String = Err.Description
+        On Error GoTo -1
+        On Error Resume Next
+        Err.Number = lStartErr
+        Err.Description = sStartErr
         EH.LogError(Err, "modRosaMain:Main")
         MessageBox.Show("Please see log file for error information.", "Startup Error in Main", MessageBoxButtons.OK, MessageBoxIcon.Error)
         PrintLine(LogFile, "------------------------------")
