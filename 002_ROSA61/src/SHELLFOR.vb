@@ -107,7 +107,7 @@ Module SHELLFOR
     'MAX MEMBRAINS LESS 1
     Public gintMaxMembrains As Short
     ''' <summary>
-    ''' Element rows 0 to 6 (GC_MAX_ELEMENT - 2) by passes 0 to 3. GlobalInit fills passes 0 to 2
+    ''' Element rows 0 to 6 (GC_MAX_ELEMENT - 2) by passes 0 to 3. GlobalInit fills passes 1 to 3
     ''' only.
     ''' </summary>
     Public gvarMemIndex(GC_MAX_ELEMENT - 2, 3) As Double
@@ -406,9 +406,9 @@ Module SHELLFOR
         gvarAreaTot(1) = 0
         gvarAreaTot(2) = 0
         gvarAreaTot(3) = 0
-        ' Uses the global pass counter as the loop variable, so it is left at 3 when the loop
+        ' Uses the global pass counter as the loop variable, so it is set back to 3 when the loop
         ' ends.
-        For glngPassNum = 0 To 2
+        For glngPassNum = 1 To 3
             For datasetr = 0 To GC_MAX_ELEMENT - 2 'INITIALIZE ARRAY TO ZERO
                 gintTubes(datasetr, glngPassNum) = 1
                 gintNumEle(datasetr, glngPassNum) = 1
@@ -433,6 +433,7 @@ Module SHELLFOR
                 gintCircFrom(datasetr, glngPassNum) = 0
             Next datasetr
         Next glngPassNum
+        glngPassNum = 3
         gvarBicFeed = 0.001 'MAY 2000 TEST BALANCE IMP - DOSE
         gvarCaFeed = 0.001
         gvarTDSSum = 2000 'MAY 2000 TEST BALANCE IMP - DOSE
@@ -457,6 +458,7 @@ Module SHELLFOR
 ' Any failure while reading logs the error and leaves every default after that point unset.
 error_handler: 
         RosaMain.EH.LogError(Err, "modShellFor:GlobalInit")
+        FileClose(filenum)
         Exit Sub
     End Sub
     
