@@ -52,6 +52,7 @@ L0:
         Exit Sub
 
 L0:
+        If fs IsNot Nothing Then fs.Close()
         ' Error 57 ends the whole application instead of being logged.
         If Err.Number = 57 Then
             End
@@ -94,7 +95,7 @@ L0:
         Dim ROSAProject As Archive = New Archive
 
         On Error GoTo L0
-        Dim fs As System.IO.Stream = File.Open(sFileName, FileMode.Open)
+        Dim fs As System.IO.Stream = File.Open(sFileName, FileMode.Open, FileAccess.Read)
         ROSAProject.Open(fs)
         CheckEntryPaths(ROSAProject, StartupPath & "\temp")
         ROSAProject.Unzip(StartupPath & "\temp")      ' All we support so far is 1 file per archive
@@ -108,6 +109,7 @@ L0:
         ' yields False.
         Return True
 L0:
+        If fs IsNot Nothing Then fs.Close()
         LoadProject = False
         MessageBox.Show(Err.Description, "ROSA File Manager", MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Function
