@@ -48,6 +48,9 @@ Public Class cDrawing
         Dim nStages As Short = m_nStages(0)
 
         ' This removes the previous schematic so that a redraw starts empty.
+        For iCtl As Integer = P.Controls.Count - 1 To 0 Step -1
+            P.Controls(iCtl).Dispose()
+        Next
         P.Controls.Clear()
 
         ' Blend only if there is a blend flow and blending is switched on.
