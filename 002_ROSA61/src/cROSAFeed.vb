@@ -90,7 +90,7 @@ L0:
             dblAcid = 1.0208333333333333 * (dblSConc - oP.WaterFed.Impurities(iSO4).Concentration.Value)
             iC = oP.Fed_Adjusted.fdSoluteIndex("NA")
             dblChgB = oP.Fed_Adjusted.Impurities(iC).Concentration.Value
-            dblChgB -= dblAcid * 80 / 98 / 2
+            dblChgB -= dblAcid * 46 / 98
             oP.Fed_Adjusted.Impurities(iC).Concentration.Value = dblChgB
             dblAcid = (dblChgB - oP.WaterFed.Impurities(iC).Concentration.Value) * 40 / 23
         End If
