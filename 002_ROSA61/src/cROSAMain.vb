@@ -895,7 +895,7 @@ errHandler:
                         Case 1
                             cTemp = 1.0#
                         Case 2
-                            cTemp = 14.50377#
+                            cTemp = 0.06894757
                     End Select
                 End If
 
@@ -921,7 +921,7 @@ errHandler:
                         Case 1
                             cTemp = 1.0#
                         Case 2
-                            cTemp = 0.0006944444444
+                            cTemp = 1440.0#
                     End Select
                 End If
             Case QtyType.BValueUnit
@@ -1021,6 +1021,7 @@ errHandler:
         ' Each column is cast directly, so a null column makes the cast fail and stops the load.
         Do While cMyReader.Read
             objSolute = New cSolute
+            objSolute.Component.ID = CShort(cMyReader.Item("C_ID"))
             objSolute.Component.C_Name = CStr(cMyReader.Item("Long_Name"))
             objSolute.Component.Short_Name = CStr(cMyReader.Item("Short_Name"))
             objSolute.Component.Charge = CShort(cMyReader.Item("Charge_Num"))
@@ -2076,6 +2077,7 @@ errHandler:
             objDesc.ID = 1
             objDesc.RName = "English"
             .Add(objDesc, "")
+            objDesc = New cDesc
             objDesc.ID = 2
             objDesc.RName = "Chinese"
             .Add(objDesc, "")
@@ -2106,7 +2108,7 @@ errHandler:
             objQty.Unit_Index = 1
             objQty.CV = 1.0#
             .Add(objQty, "")
-            objQty = .Qty
+            objQty = New cQty
             objQty.ID = 2
             objQty.Unit = "F"
             objQty.Unit_Index = 2
@@ -2126,13 +2128,13 @@ errHandler:
             objQty.Unit_Index = 1
             objQty.CV = 1.0#
             .Add(objQty, "")
-            objQty = .Qty
+            objQty = New cQty
             objQty.ID = 2
             objQty.Unit = "kilogram"
             objQty.Unit_Index = 2
             objQty.CV = 0.001
             .Add(objQty, "")
-            objQty = .Qty
+            objQty = New cQty
             objQty.ID = 3
             objQty.Unit = "lb"
             objQty.Unit_Index = 3
