@@ -102,7 +102,7 @@ eh:
         Dim dChartIS As Double
         ' Ionic strength above 1.8 is held at 1.8 and small values are raised to 0.01, which keeps
         ' the fit inside its range.
-        If oW.IonStrength < 0.012 Then
+        If oW.IonStrength < 0.01 Then
             dChartIS = 0.01
         ElseIf oW.IonStrength > 1.8 Then
             dChartIS = 1.8
@@ -163,6 +163,7 @@ eh:
             oS.Concentration.Value = dA_KSP * dChartIS * dChartIS + dB_KSP * dChartIS + dC_KSP
         End If
         If oS.Concentration.Value > 0 Then
+            dCa = 0
             iCa_Index = oW.fdSoluteIndex("Ba")
             If iCa_Index > 0 Then
                 dCa = oW.Impurities.Item(iCa_Index).Equiv_Conc.Value / oW.Impurities.Item(iCa_Index).Component.Charge / 1000.0#
@@ -203,6 +204,7 @@ eh:
         End If
         oS.Concentration.Value = dA_KSP * dChartIS * dChartIS + dB_KSP * dChartIS + dC_KSP
         If oS.Concentration.Value > 0 Then
+            dCa = 0
             iCa_Index = oW.fdSoluteIndex("Sr")
             If iCa_Index > 0 Then
                 dCa = oW.Impurities.Item(iCa_Index).Equiv_Conc.Value / oW.Impurities.Item(iCa_Index).Component.Charge / 1000.0#
@@ -233,6 +235,8 @@ eh:
         'Set Ksp = 5.2 * 10 ^ -11
         oS.Concentration.Value = 0.000000000052
         If oS.Concentration.Value > 0 Then
+            dCa = 0
+            dAnion = 0
             iCa_Index = oW.fdSoluteIndex("Ca")
             If iCa_Index > 0 Then
                 dCa = oW.Impurities.Item(iCa_Index).Equiv_Conc.Value / oW.Impurities.Item(iCa_Index).Component.Charge / 1000.0#
@@ -276,6 +280,7 @@ eh:
             oS.Concentration.Value = oS.Concentration.Value * 0.0087 * System.Math.Exp(0.6042 * oW.pH)
         End If
         If oS.Concentration.Value > 0 Then
+            dCa = 0
             iCa_Index = oW.fdSoluteIndex("SiO2")
             If iCa_Index > 0 Then
                 ' SiO2 is compared by mass concentration, not molarity, to match the mg/L
@@ -309,8 +314,9 @@ eh:
         dChartIS = oW.IonStrength
         oS.Concentration.Value = dA_KSP * dChartIS * dChartIS + dB_KSP * dChartIS + dC_KSP
         If oS.Concentration.Value > 0 Then
+            dCa = 0
             iCa_Index = oW.fdSoluteIndex("Mg")
-            If iCa_Index > 1 Then
+            If iCa_Index > 0 Then
                 dCa = oW.Impurities.Item(iCa_Index).Equiv_Conc.Value / oW.Impurities.Item(iCa_Index).Component.Charge / 1000.0#
             End If
             iAnion_Index = oW.fdSoluteIndex("OH")
@@ -369,11 +375,11 @@ eh:
             dIS = oDW.IonStrength
             'Modified 6/5/2006
             iCa_Index = oDW.fdSoluteIndex("Ca")
-            If iCa_Index > 1 Then
+            If iCa_Index > 0 Then
                 dCa = oDW.Impurities.Item(iCa_Index).Concentration.Value
             End If
             iHCO3_Index = oDW.fdSoluteIndex("HCO3")
-            If iHCO3_Index > 1 Then
+            If iHCO3_Index > 0 Then
                 dHCO3 = oDW.Impurities.Item(iHCO3_Index).Concentration.Value
             End If
             If dCa > 0.0# And dHCO3 > 0.0# Then
@@ -866,7 +872,7 @@ eh:
                 End If
             Next iT
 
-            If iFI_MXFeed > 1 Then
+            If iFI_MXFeed > 0 Then
                 ReDim oSoluteT(iFI_MXFeed)
             End If
 
@@ -899,7 +905,10 @@ eh:
                                 Exit For
                             End If
                         Else
-                            oSoluteT(ii) = oS
+                            oSoluteT(ii) = New cSolute
+                            oSoluteT(ii).Component = oS.Component
+                            oSoluteT(ii).CACO3_Factor = oS.CACO3_Factor
+                            oSoluteT(ii).Ion_Strength_Factor = oS.Ion_Strength_Factor
                             dSoluteConc = oS.Concentration.Value * oW.Feeding_Fraction
                             oSoluteT(ii).Concentration.Value = dSoluteConc
                             dBalanceConc = oS.Balance_Conc.Value * oW.Feeding_Fraction
