@@ -81,7 +81,7 @@ Public Class cROSASys
                     If mvarFeed_Stream.Flow.Value > 0 Then
                         ' For example, a permeate flow of 75 and a feed flow of 100 give 75 / 100
                         ' = 0.75.
-                        mvarRecovery = mvarPermeate_Stream.Flow.Value / mvarFeed_Stream.Flow.Value
+                        Return mvarPermeate_Stream.Flow.Value / mvarFeed_Stream.Flow.Value
                     End If
                 End If
             End If
