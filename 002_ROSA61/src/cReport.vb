@@ -52,6 +52,8 @@ Public Class cReport
 
 ErrHandler:
 
+        If Not xwriter Is Nothing Then xwriter.Close()
+
         ' Errors are told apart by text in Err.Description. Bad file names and denied access get a
         ' message box naming the target, and everything else is logged.
         If Err.Description.IndexOf("bad file name") > 0 Then
