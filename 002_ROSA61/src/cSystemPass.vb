@@ -155,7 +155,7 @@ LOCALERROR:
         Dim j As Short
         Dim FlowExists As Boolean
 
-        FlowExists = True           'Assume flow exists
+        FlowExists = False          'Assume flow does not exist
         For j = 0 To mMaxEntry
             If mStreamList(kFrom, j) = FromID And mStreamList(kTo, j) = ToID Then
                 ' Every row with this exact From/To pair is rewritten to point back at its source.
