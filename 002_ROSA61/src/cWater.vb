@@ -776,7 +776,7 @@ Err_Handler:
                 End If
             ElseIf dblA < 1 Then
                 'bicarbonate rich
-                dblDeno = 5.011872336272725E-07 * (dblCO2 / dblHCO3)
+                If dblHCO3 > 0 Then dblDeno = 5.011872336272725E-07 * (dblCO2 / dblHCO3)
             End If
         End If
         If dblDeno > 0 Then
@@ -934,8 +934,8 @@ Err_Handler:
     End Function
 
     ''' <summary>
-    ''' Charged solutes get Concentration = Equiv_Conc × WM ÷ |z|. For neutral solutes this branch
-    ''' writes Equiv_Conc, not Concentration.
+    ''' Charged solutes get Concentration = Equiv_Conc × WM ÷ |z|. Neutral solutes get
+    ''' Concentration = Equiv_Conc × WM.
     ''' </summary>
     Public Sub CalConcFromEquivConc()
         PrintLine(LogFile, "cWater:CalConcFromEquivConc")
@@ -949,7 +949,7 @@ Err_Handler:
                 If Math.Abs(mvarImpurities.Item(i).Component.Charge) <> 0 Then
                     mvarImpurities.Item(i).Concentration.Value = mvarImpurities.Item(i).Equiv_Conc.Value * mvarImpurities.Item(i).Component.WM.Value / Math.Abs(mvarImpurities.Item(i).Component.Charge)
                 Else
-                    mvarImpurities.Item(i).Equiv_Conc.Value = mvarImpurities.Item(i).Concentration.Value * mvarImpurities.Item(i).Component.WM.Value
+                    mvarImpurities.Item(i).Concentration.Value = mvarImpurities.Item(i).Equiv_Conc.Value * mvarImpurities.Item(i).Component.WM.Value
                 End If
             Next
         End If
@@ -972,7 +972,7 @@ Err_Handler:
                     If cnt = 0 Then cnt = 1
                     mvarImpurities.Item(i).Equiv_Conc.Value = mvarImpurities.Item(i).Balance_Conc.Value / mvarImpurities.Item(i).Component.WM.Value * cnt
                 Else
-                    mvarImpurities.Item(i).Equiv_Conc.Value = mvarImpurities.Item(i).Balance_Conc.Value / mvarImpurities.Item(i).Component.WM.Value
+                    mvarImpurities.Item(i).Equiv_Conc.Value = mvarImpurities.Item(i).Balance_Conc.Value
                 End If
             Next
         End If
@@ -1617,7 +1617,7 @@ Err_Handler:
     End Sub
 
     ''' <summary>
-    ''' Reads Temperature.Value as degrees C without checking Unit_Index, and uses 273.15 where the
+    ''' Converts Temperature.Value to degrees C when Unit_Index is 2, and uses 273.15 where the
     ''' Tc overload uses 273.16.
     ''' </summary>
     Private Function pKaH2CO3() As Double
@@ -1641,6 +1641,7 @@ Err_Handler:
         Dim K0, Lamda, Tk, ln_A As Double
 
         Tc = mvarTemperature.Value
+        If mvarTemperature.Unit_Index = 2 Then Tc = (Tc - 32) * 5 / 9
         Tk = Tc + 273.15
         ln_A = 1.00005143702176 + -7.37300817291169E-06 * Tc + -2.8158767373654E-06 * Tc ^ 2 + _
             (7.92342954016285E-07 + -2.84895225565125E-09 * Tc + 2.84159531718951E-11 * Tc ^ 2) * b + _
@@ -1687,6 +1688,7 @@ Err_Handler:
         Dim K0, Lamda, Tk, ln_A As Double
 
         Tc = mvarTemperature.Value
+        If mvarTemperature.Unit_Index = 2 Then Tc = (Tc - 32) * 5 / 9
         Tk = Tc + 273.15
         ln_A = 1.00005143702176 + -7.37300817291169E-06 * Tc + -2.8158767373654E-06 * Tc ^ 2 + _
             (7.92342954016285E-07 + -2.84895225565125E-09 * Tc + 2.84159531718951E-11 * Tc ^ 2) * b + _
