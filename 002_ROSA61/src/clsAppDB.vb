@@ -90,6 +90,8 @@ Public Class clsAppDB
         conn.Close()
         Exit Sub
 AssignElementDataAccessErr:
+        If Not dr Is Nothing AndAlso Not dr.IsClosed Then dr.Close()
+        If Not conn Is Nothing Then conn.Close()
         ' sCmd is still empty here if the failure happened before the query text was set.
         MessageBox.Show("*Exception in clsAppDB:AssignElementDataAccess: " & Err.Description & vbNewLine & sCmd, "SPECIAL ELEMENTS", MessageBoxButtons.OK, MessageBoxIcon.Error)
         EH.colMsg.Add(Err.Description)
