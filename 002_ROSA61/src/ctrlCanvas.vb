@@ -420,7 +420,6 @@ L1:
 
         pThinBlack.Dispose()
         pThickBlack.Dispose()
-        gr.Dispose()
     End Sub
 End Class
 
@@ -473,6 +472,5 @@ Public Class cSmartValve
         gr.DrawLine(pThinBlack, 0, 0, Me.Width, Me.Height - 1)
 
         pThinBlack.Dispose()
-        gr.Dispose()
     End Sub
 End Class
