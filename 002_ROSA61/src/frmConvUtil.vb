@@ -127,6 +127,8 @@ Public Class frmConvUtil
 
 FileOpen_Error:
 
+        If oRs IsNot Nothing Then oRs.Close()
+        If oConn IsNot Nothing Then oConn.Close()
         MessageBox.Show(Err.Description, "OpenDBFile", MessageBoxButtons.OK, MessageBoxIcon.Error)
         PrintLine(RosaMain.LogFile, "frmConvUtil:OpenDBFile: " & Err.Description)
         nErrors += 1
@@ -304,6 +306,8 @@ Run_Error:
 ConvertProject_Error:
 
         PrintLine(RosaMain.LogFile, "frmConvUtil:ConvertProject: " & Err.Description)
+        If oRs IsNot Nothing Then oRs.Close()
+        If oConn IsNot Nothing Then oConn.Close()
         nErrors += 1
 
     End Sub
@@ -379,6 +383,7 @@ ConvertProject_Error:
 ProjCases_Error:
 
         PrintLine(RosaMain.LogFile, "frmConvUtil:ProjectCases: " & Err.Description)
+        If oRs IsNot Nothing Then oRs.Close()
         nErrors += 1
 
     End Sub
