@@ -303,8 +303,8 @@ ErrHandler:
 
     Private Sub TabControl1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabControl1.Click
         Dim s As String
-        Dim objtooltipScal As New ToolTip
-        Dim objtooltipTemp As New ToolTip
+        Static objtooltipScal As New ToolTip
+        Static objtooltipTemp As New ToolTip
 
         On Error GoTo ErrHandler
 
@@ -326,6 +326,7 @@ ErrHandler:
 
                 If oProject Is Nothing Then
                     MsgBox("oProject is hosed.")
+                    Exit Sub
                 End If
                 'Update system pH
                 lblSystemPh.Text = oProject.Item(cState.nCurrentCase).WaterFed.pH.ToString("0.00")
@@ -337,7 +338,7 @@ ErrHandler:
                 ' stream.
                 If oProject.Item(cState.nCurrentCase).WaterFeeds.Count = 1 Then
                     txtScalingTemp.ReadOnly = False
-                    objtooltipScal.Dispose()
+                    objtooltipScal.RemoveAll()
                 Else
                     txtScalingTemp.ReadOnly = True
                     objtooltipScal.SetToolTip(txtScalingTemp, "Temperature cannot be changed here because there is more than one feed stream.")
@@ -359,7 +360,7 @@ ErrHandler:
                 ' The operating temperature follows the same single-feed rule as the scaling tab.
                 If oProject.Item(cState.nCurrentCase).WaterFeeds.Count = 1 Then
                     txtOpTemp.ReadOnly = False
-                    objtooltipTemp.Dispose()
+                    objtooltipTemp.RemoveAll()
                 Else
                     txtOpTemp.ReadOnly = True
                     objtooltipTemp.SetToolTip(txtOpTemp, "Temperature cannot be changed here because there is more than one feed stream.")
@@ -604,6 +605,14 @@ ErrHandler:
 
     Private Sub rbCurrentPass2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbCurrentPass2.Click
         If rbCurrentPass2.Checked = True Then
+            ' The check runs before the pass-2 controls are switched over, so they keep their
+            ' pass-1 state when no second pass exists yet.
+            If oProject.Item(cState.nCurrentCase).RO_System.Passes.Count = 1 Then
+                MsgBox("Need to add a pass.")
+                rbCurrentPass1.Checked = True
+                Exit Sub
+            End If
+
             cState.bDraw = True
             cState.nCurrentPass = 2
             cState.nCurrentStage = 1
@@ -614,13 +623,6 @@ ErrHandler:
             lblFeedPress.Enabled = False
             txtFeedPress.Enabled = False
             lblConfigFeedPressUnit.Enabled = False
-
-            ' The pass-2 controls are switched over before this check, so they stay that way even
-            ' when no second pass exists yet.
-            If oProject.Item(cState.nCurrentCase).RO_System.Passes.Count = 1 Then
-                MsgBox("Need to add a pass.")
-                Exit Sub
-            End If
 
             PrintLine(LogFile, "Pass 2 entered.")
             FillElementTypes(oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(2).feed_stream.WaterType_ID, "rbCurrentPass2")
