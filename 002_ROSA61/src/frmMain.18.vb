@@ -73,12 +73,12 @@ Partial Public Class frmMain
         Dim sName As String
 		For i = 1 To o2use.Impurities.Count
             If o2use.Impurities.Item(i).Component.DataEntry = 1 Then
-                If Trim(o.Impurities.Item(i).Component.Short_Name) = "H3BO3" Then
+                If Trim(o2use.Impurities.Item(i).Component.Short_Name) = "H3BO3" Then
                     sName = "Boron(B)"
                 Else
                     sName = o2use.Impurities.Item(i).Component.C_Name
                     If (System.Globalization.CultureInfo.CurrentCulture.Name = "zh-CN") Then
-                        sName = rm.GetString(o.Impurities.Item(i).Component.Short_Name)
+                        sName = rm.GetString(o2use.Impurities.Item(i).Component.Short_Name)
                     End If
                 End If
                 Dim nCharge As Single = o2use.Impurities.Item(i).Component.Charge
@@ -99,14 +99,14 @@ Partial Public Class frmMain
                     sWM = "N/A"
                 End If
 
-                Dim nIS As Single = o.Impurities.Item(i).Ion_Strength_Factor
+                Dim nIS As Single = o2use.Impurities.Item(i).Ion_Strength_Factor
 
-                If o.Impurities.Item(i).CACO3_Factor <> 0 Then
-                    strCaFactor = VB.Format(o.Impurities.Item(i).CACO3_Factor, "#0.00")
+                If o2use.Impurities.Item(i).CACO3_Factor <> 0 Then
+                    strCaFactor = VB.Format(o2use.Impurities.Item(i).CACO3_Factor, "#0.00")
                 Else
                     strCaFactor = ""
                 End If
-                Dim nBalanceConc As Single = o.Impurities.Item(i).Balance_Conc.Value
+                Dim nBalanceConc As Single = o2use.Impurities.Item(i).Balance_Conc.Value
                 IonT.AddRow(o2use.Impurities.Item(i).Component.ID, sName.Trim, nCharge, 0, sTemp, nWaterFed_Adjusted, str_mg_per_l, strCaFactor, nMW, sWM, nIS, nBalanceConc, sDefaultConc)
             End If
         Next
@@ -594,6 +594,7 @@ EH:
         Dim i As Short
         Dim dblTotal1, dblConc As Double
         Dim sPrint As String
+        Dim nRow As Short
 
         For i = 1 To oProject.Item(nCurrentCase).WaterFed.Impurities.Count
             ' The total covers every impurity, not only DataEntry = 1 rows. A zero result disables
@@ -612,10 +613,13 @@ EH:
                 End If
             End If
 
-            ' The grid row i - 1 is assumed to be impurity i. This holds for every impurity,
-            ' including those with DataEntry <> 1. Under On Error Resume Next, a failed row write
+            ' The grid lists only DataEntry = 1 impurities, so nRow counts those rows in order.
+            ' Under On Error Resume Next, a failed row write
             ' is skipped silently.
-            IonT.IonTable.Rows(i - 1).Item("COL_TOTAL_CONC") = sPrint
+            If oProject.Item(nCurrentCase).WaterFed.Impurities.Item(i).Component.DataEntry = 1 Then
+                IonT.IonTable.Rows(nRow).Item("COL_TOTAL_CONC") = sPrint
+                nRow = nRow + 1
+            End If
         Next
 
         LoadTotalIons = dblTotal1
