@@ -164,8 +164,8 @@ ErrHandler:
 						Exit For
 					End If
 				Next j
-				Call CalcPassFlux(oProject.getCase(i).RO_System.Passes.Item(iPassID), True, "frmMain.Recalcflow")
 				If iPassID > 0 And iPassID <= oProject.getCase(i).RO_System.Passes.Count Then
+					Call CalcPassFlux(oProject.getCase(i).RO_System.Passes.Item(iPassID), True, "frmMain.Recalcflow")
 					s = "Stage " & cState.nCurrentStage
 					For j = 1 To oProject.getCase(i).RO_System.Passes.Item(iPassID).Stages.Count
 						If Trim(UCase(oProject.getCase(i).RO_System.Passes.Item(iPassID).Stages.Item(j).Stage_Name)) = UCase(s) Then
@@ -173,15 +173,17 @@ ErrHandler:
 							Exit For
 						End If
 					Next j
-					' Shown value is pass permeate flow times recovery, e.g. 100 × 0.75 = 75.
-					d = oProject.getCase(i).RO_System.Passes.Item(iPassID).permeate_stream.Flow.Value * oProject.getCase(i).RO_System.Passes.Item(iPassID).Recovery
+					' Shown value is the pass permeate flow.
+					d = oProject.getCase(i).RO_System.Passes.Item(iPassID).permeate_stream.Flow.Value
 					txtConfigPermFlow.Text = getFormatedNum((d))
 					d = oProject.getCase(i).RO_System.Passes.Item(iPassID).feed_stream.Flow.Value
 					txtConfigFeedFlow.Text = getFormatedNum((d))
 					d = oProject.getCase(i).RO_System.Passes.Item(iPassID).SideStream
 					txtPass2ConcFlow.Text = IIf(d <> 0, getFormatedNum(d), sNone)
-					d = oProject.getCase(i).RO_System.Passes.Item(iPassID).Stages.Item(iStgID).RecircleStream.Flow.Value
-					txtPass2ConcFlow.Text = IIf(d <> 0, getFormatedNum(d), sNone)
+					If iStgID > 0 And iStgID <= oProject.getCase(i).RO_System.Passes.Item(iPassID).Stages.Count Then
+						d = oProject.getCase(i).RO_System.Passes.Item(iPassID).Stages.Item(iStgID).RecircleStream.Flow.Value
+						txtPass2ConcFlow.Text = IIf(d <> 0, getFormatedNum(d), sNone)
+					End If
 				End If
 			End If
 		Next i
