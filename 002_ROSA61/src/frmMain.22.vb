@@ -98,7 +98,7 @@ ErrHandler:
 
         sMsg = ChkScaleSoftening(idx)
         If sMsg > "" Then
-            MsgBox("Enter leakage value for calcium ion.") : Exit Sub
+            MsgBox(sMsg) : Exit Sub
         End If
 
         dCaLeak = CDbl(txtCaLeak.Text)
