@@ -248,9 +248,8 @@ ErrHandler:
         ' The unit comes from the pass 1 feed and the value is not converted.
         sUnit = oProject(cState.nCurrentCase).RO_System.Passes(1).feed_stream.Flow.Unit
         Me.lblSysFeedFlowData.Text = getFormatedNum(fd) & " " & sUnit
-        ' A zero feed raises no error here. Double division yields Infinity or NaN, and that value
-        ' is stored as recovery.
-        fd2 = oProject(cState.nCurrentCase).RO_System.permeate_stream.Flow.Value / fd
+        ' A zero feed gives a recovery of 0, as in ChangeSystemPerm.
+        If fd > 0 Then fd2 = oProject(cState.nCurrentCase).RO_System.permeate_stream.Flow.Value / fd
         oProject(cState.nCurrentCase).RO_System.Recovery = fd2
         Me.lblSysRecoveryData.Text = getFormatedNum(fd2 * 100) & "%"
         fd2 = oProject(cState.nCurrentCase).RO_System.permeate_stream.Flow.Value
