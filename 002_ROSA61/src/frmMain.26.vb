@@ -34,11 +34,13 @@ Partial Public Class frmMain
                 If dblFeedP > 2000 Then
                     MsgBox("The requested applied pressure was substantially higher than maximum recommended operating pressure.")
                     txtFeedPress.Text = Trim(Str(oProject(CStr(cState.nCurrentCase)).RO_System.Passes(cState.nCurrentPass).Stages(CStr(cState.nCurrentStage)).BoosterPump.Pressure.Value))
+                    Exit Sub
                 End If
             Case Else
-                If dblFeedP / 14.5038 > 2000 Then
+                If dblFeedP * 14.5038 > 2000 Then
                     MsgBox("The requested applied pressure was substantially higher than maximum recommended operating pressure.")
                     txtFeedPress.Text = Trim(Str(oProject(CStr(cState.nCurrentCase)).RO_System.Passes(cState.nCurrentPass).Stages(CStr(cState.nCurrentStage)).BoosterPump.Pressure.Value))
+                    Exit Sub
                 End If
         End Select
 
@@ -277,11 +279,12 @@ ErrHandler:
         If cState.nCurrentCase > 0 And cState.nCurrentCase <= oProject.GetMaxCaseNum() And oProject(CStr(cState.nCurrentCase)).EnterIons Then 'create a new solution
             If cState.nCurrentFeed > 0 And cState.nCurrentFeed <= oProject(CStr(cState.nCurrentCase)).WaterFeeds.Count Then 'Create a new solution for the changed pH
                 Dim dOldPH As Double = oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed).pH
-                ' The feed pH is stored before the call, so ReDisplayDataonNewpH sees the new
-                ' value as its original value.
+                ' The feed pH is stored for the mixture calculation, then put back so that
+                ' ReDisplayDataonNewpH sees the old value as its original value.
                 oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed).pH = dblPH
                 oProject(CStr(cState.nCurrentCase)).CalWaterMixture("ChangeFeedPH")
                 mblnEnableScaling = ChkScaling() 'change to error collection
+                oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed).pH = dOldPH
                 If ReDisplayDataonNewpH(oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed), dblPH, "frmMain:UpdateFeedPH") Then 'feed solution tds change
                     LoadCalIonConc2Grid(oProject(CStr(cState.nCurrentCase)).WaterFeeds(cState.nCurrentFeed), "frmMain:ChangeFeedPH")
                     ' The mixture is recalculated a second time because the ion concentrations
