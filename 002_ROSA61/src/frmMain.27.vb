@@ -290,6 +290,7 @@ MyError:
 MyError:
         '4.0.0.1 (2) 11/27/07 Added clsEventHandler calls ---
         RosaMain.EH.LogError(Err(), "frmMain:UpdateUIOpenedProject")
+        bFileOpening = False
     End Sub
 
     Private Sub txtProjectInfo_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtProjectInfo.TextChanged
@@ -397,6 +398,7 @@ MyError:
         For i = 1 To oProject(CStr(cState.nCurrentCase)).WaterFeeds.Count
             cboFeedNo.Items.Add(CStr(i))
         Next i
+        If cboFeedNo.Items.Count > 0 Then cboFeedNo.SelectedIndex = 0
 
         Dim strLogo As String
         strLogo = System.Windows.Forms.Application.StartupPath & "\logo.html"
@@ -409,6 +411,7 @@ MyError:
 MyError:
         '4.0.0.1 (2) 11/27/07 Added clsEventHandler calls ---
         RosaMain.EH.LogError(Err(), "frmMain:cboCase_SelectedIndexChanged")
+        bCaseChanging = False
     End Sub
 
     Private Sub DisplayProjCaseData(ByVal oP As cROSAProjItem, ByVal sFrom As String, Optional ByVal intFeedIdx As Integer = 1)
