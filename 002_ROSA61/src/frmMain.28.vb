@@ -28,7 +28,7 @@ Partial Public Class frmMain
         Dim sMessage, sWindowTitle As String
         Dim oLRef As cROSAProjItem
         Dim fRes As DialogResult
-        Dim tip As ToolTip
+        Static tip As ToolTip
         Dim lWaterType As Short
 
         ' The water type of the case shown before the add is kept here, because the current
@@ -146,8 +146,8 @@ Partial Public Class frmMain
         ' it equals Maximum.
         Me.CaseBar.Value = cState.nCurrentCase
         Me.lblCase2.Visible = True
-        ' A new ToolTip is created on every add.
-        tip = New ToolTip
+        ' One ToolTip is created on the first add and reused after that.
+        If tip Is Nothing Then tip = New ToolTip
         tip.SetToolTip(Me.CaseBar, "Use this control for case selection when you have more than nine cases.")
         ' Radio buttons cover only cases 2 to 9. Case 2 also shows rbCase1, which stays hidden
         ' while there is a single case. From case 10 on, every radio is unchecked and the
