@@ -345,6 +345,7 @@ L0:
         Dim dblTemp As Double
         Dim sTemp As String
         sTemp = txtFeedTemp.Text
+        If Not IsNumeric(sTemp) Then Exit Sub
 
         dblTemp = CType(sTemp, Double)
         sTempErr = chkTemperature(dblTemp, oProject.Temperature_Unit, bAdvisory)
@@ -406,6 +407,9 @@ L0:
                 MsgBox(s)
                 oProject.Item(CStr(nCurrentCase)).Fed_Adjusted.pH = oProject.Item(CStr(nCurrentCase)).WaterFed.pH
                 oProject.Item(CStr(nCurrentCase)).Dosing_Chem.RName = strChecked
+                lID = goRosa.GetDescID(goDosingChems, strChecked)
+                oProject.Item(CStr(nCurrentCase)).Dosing_Chem.ID = CType(lID, Integer)
+                GetIonsFromChemical(oProject.Item(CStr(nCurrentCase)).Dosing_Chem, mstrDosingCatIon, mstrDosingAnion)
                 txtScalePh.Text = CStr(oProject.Item(CStr(nCurrentCase)).Fed_Adjusted.pH)
                 CalcScaleConc("cboScalingDosingChem")
             Else
