@@ -374,6 +374,7 @@ ERH:
 ERH: EH.LogError(Err, "frmMain:UpdateFeedPct")
     End Sub
 
+	Private toolTipDegas As ToolTip = New ToolTip()
 	Private Sub rbPctCarbonRem_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles rbPctCarbonRem.CheckedChanged
         On Error GoTo ERH
 
@@ -383,8 +384,7 @@ ERH: EH.LogError(Err, "frmMain:UpdateFeedPct")
             txtPctDegas.Enabled = True
             ' The single entry box is moved beside whichever degas option is checked.
             txtPctDegas.Top = rbPctCarbonRem.Top
-            Dim toolTip1 As ToolTip = New ToolTip()
-            toolTip1.SetToolTip(txtPctDegas, "Based on percent removal of total molar carbonate content (CO2 + HCO3 + CO3)")
+            toolTipDegas.SetToolTip(txtPctDegas, "Based on percent removal of total molar carbonate content (CO2 + HCO3 + CO3)")
             oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = 1 '0 = none, 1 = Perc removal, 2 = partial pressure, 3 = mass 
         End If
         Exit Sub
@@ -415,8 +415,7 @@ ERH: EH.LogError(Err, "frmMain:rbPctCarbonRem_CheckedChanged")
 				txtPctDegas.Text = sNone
 				oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasData = 0
             End If
-            Dim toolTip1 As ToolTip = New ToolTip()
-            toolTip1.SetToolTip(txtPctDegas, "The partial pressure of CO2 in air is about 0.00037 atm.")
+            toolTipDegas.SetToolTip(txtPctDegas, "The partial pressure of CO2 in air is about 0.00037 atm.")
 			oProject(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).SideFeed.DegasOption = 2 '0 = none, 1 = Perc removal, 2 = partial pressure, 3 = mass 
 		End If
 	End Sub
