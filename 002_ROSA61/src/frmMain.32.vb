@@ -149,7 +149,8 @@ ErrHandler:
         Dim sFail As String
 
         ' Paint runs on every repaint. Errors logged during startup abort the program on the first
-        ' paint. Me.Close does not return, so the folder and language checks below still run.
+        ' paint. Me.Close does not return, so the folder and language checks below still run, on the
+        ' first paint only.
         If EH.colMsg.Count > 0 Then
             cState.bAbort = True
             PrintLine(LogFile, "ROSA is aborting due to errors.")
@@ -159,6 +160,9 @@ ErrHandler:
         End If
 
         'Check default folder existence
+        Static bWarningsShown As Boolean
+        If bWarningsShown Then Exit Sub
+        bWarningsShown = True
         If cState.sDefaultFolder <> "" Then
             If Not System.IO.Directory.Exists(cState.sDefaultFolder) Then
                 sFail = "Your default folder '" & cState.sDefaultFolder & "' no longer exists."
