@@ -182,7 +182,7 @@ L0:
             If System.Globalization.CultureInfo.CurrentCulture.Name = "zh-CN" Then
                 sKey = "uid=" & goUnitSets.Item(i).ID
                 strTxt = rm.GetString(sKey)
-                aList.Add(New clsListItem(goUnitSets.Item(i).RName, CStr(goUnitSets.Item(i).ID)))
+                aList.Add(New clsListItem(strTxt, CStr(goUnitSets.Item(i).ID)))
             End If
             '-------------------------
         Next i
