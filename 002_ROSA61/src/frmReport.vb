@@ -26,6 +26,8 @@ Public Class frmReport
 
     Private Form2 As frmReport2
 
+    Private m_OverviewForms As New System.Collections.Generic.List(Of frmReport2)
+
     Private bFormLoaded As Boolean
 #End Region
 
@@ -68,6 +70,7 @@ Public Class frmReport
 
     Private Sub lnkNewWindow_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkNewWindow.LinkClicked
         Form2 = New frmReport2(m_sOverview)
+        m_OverviewForms.Add(Form2)
         Form2.Show()
     End Sub
 
@@ -80,10 +83,10 @@ Public Class frmReport
     End Sub
 
     Private Sub frmReport_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' Form2 stays Nothing until the overview link has been clicked.
-        If Form2 IsNot Nothing Then
-            Form2.Close()
-        End If
+        ' The list stays empty until the overview link has been clicked.
+        For Each f As frmReport2 In m_OverviewForms
+            f.Close()
+        Next
     End Sub
 
     Private Sub lnkPrintSetup_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkPrintSetup.LinkClicked
