@@ -73,9 +73,9 @@ Public Class frmReport2
     Private Sub lnkPrintSetup_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkPrintSetup.LinkClicked
         ' Page setup must run first, or the print below would use the previous settings.
         Me.AxWebBrowser1.ExecWB(SHDocVw.OLECMDID.OLECMDID_PAGESETUP, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_PROMPTUSER)
-        ' No print dialog here, so the job goes straight out using the page setup the user just
-        ' chose.
-        Me.AxWebBrowser1.ExecWB(SHDocVw.OLECMDID.OLECMDID_PRINT, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_DONTPROMPTUSER)
+        ' The print dialog lets the user confirm or cancel the job, using the page setup the user
+        ' just chose.
+        Me.AxWebBrowser1.ExecWB(SHDocVw.OLECMDID.OLECMDID_PRINT, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_PROMPTUSER)
     End Sub
 
 End Class
