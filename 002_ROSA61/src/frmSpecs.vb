@@ -82,12 +82,13 @@ Public Class frmSpecs
       For nRow = 0 To nRows
          sThisSpec = goRosa.getProdSpec(sProductList(nRow))
 
+         Array.Clear(sSpecs, 0, sSpecs.Length)
          i = 0
          nOffset = sThisSpec.IndexOf(";")
 
          ' Fields are taken up to each ";" and text after the last ";" is dropped, so "A;B;"
          ' yields A and B while "A;B" yields only A. An empty field stops the scan early. Slots
-         ' not refilled keep the previous product's values.
+         ' not refilled are left empty.
          Do While nOffset > 0
             sSpecs(i) = sThisSpec.Substring(0, nOffset)
             sThisSpec = sThisSpec.Substring(nOffset + 1)
