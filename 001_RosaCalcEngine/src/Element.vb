@@ -87,8 +87,8 @@ Public Class Element
     ''' <summary>
     ''' Return codes: 3 when the feed pressure is below the permeate pressure or the TDS exceeds
     ''' 1000000, with no permeate and the concentrate equal to the feed; 4 when no flow reaches the
-    ''' element or the permeate would take nearly all of it; 0 otherwise. Problems are reported
-    ''' through EH.colMsg.
+    ''' element or the permeate would take nearly all of it; -1 after an exception; 0 otherwise.
+    ''' Problems are reported through EH.colMsg.
     ''' </summary>
     Public Function perform_calculations(ByRef ComplexCalc As Boolean, ByVal sFrom As String) As Short
         'Purpose: To take feed characteristics and produce product and
@@ -560,6 +560,7 @@ Public Class Element
 
 errorhandler:
         EH.colMsg.Add("*Exception in Element:perform_calculations: " & Err.Description)
+        perform_calculations = -1
 
     End Function
 

@@ -162,6 +162,7 @@ Public Class Pressure_Vessel
 
 err_perform_calculations:
         EH.colMsg.Add("*Exception in Pressure_Vessel:perform_calculations: " & Err.Description)
+        perform_calculations = -1
         Exit Function
 
     End Function
