@@ -4,7 +4,7 @@ Imports RosaCalcEngine
 Public Class cROSASysCalc
     ''' <summary>
     ''' Any error jumps to L0. The message is logged and added to EH.colMsg, and the function then
-    ''' returns Nothing without loading results into oROSASys.
+    ''' returns it as the only message, without loading results into oROSASys.
     ''' </summary>
     Function RunSysCalc(ByRef oROSASys As cROSASys, ByRef oResultsXML As XmlDocument) As Collection
         '*** Run the current system
@@ -28,6 +28,7 @@ Public Class cROSASysCalc
             Dim sSQL As String = "DELETE FROM tHysteresis"
             Dim oCmd As New OleDbCommand(sSQL, oConn)
             oCmd.ExecuteNonQuery()      'Go to the DB and delete the tHysteresis table
+            oConn.Close()
         End If
         PrintLine(RosaMain.LogFile, " *******************************************************")
         PrintLine(RosaMain.LogFile, " RunSysCalc->Running calcEngine(oSystemXML, oResultsXML)")
@@ -54,6 +55,9 @@ L0:
         PrintLine(RosaMain.LogFile, "*Exception in cROSASysCalc:RunSysCalc: " & Err.Description & " LogFile=" & CStr(RosaMain.LogFile))
 
         RosaMain.EH.colMsg.Add(Err.Description)
+        oCollToReturn = New Collection
+        oCollToReturn.Add("*Exception in cROSASysCalc:RunSysCalc: " & Err.Description)
+        Return oCollToReturn
 
     End Function
 End Class
