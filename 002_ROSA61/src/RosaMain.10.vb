@@ -84,9 +84,9 @@ Partial Module RosaMain
                 oTarget.Recovery = oTarget.permeate_stream.Flow.Value / oTarget.feed_stream.Flow.Value
             End If
         End If
-        ' Concentrate flow is the source pass's feed flow less the permeate flow copied above,
+        ' Concentrate flow is the target pass's feed flow less the permeate flow copied above,
         ' e.g. feed 100 and permeate 75 give concentrate 25.
-        oTarget.Concentrate_Stream.Flow.Value = oSrc.feed_stream.Flow.Value - oTarget.permeate_stream.Flow.Value
+        oTarget.Concentrate_Stream.Flow.Value = oTarget.feed_stream.Flow.Value - oTarget.permeate_stream.Flow.Value
         Exit Sub
 EH:
         EH.LogError(Err, "modRosaMain:CpSysPasses")
