@@ -374,6 +374,8 @@ LocalErrHandler:
         Exit Sub
 
 LocalErrHandler:
+        If Not dbread Is Nothing AndAlso Not dbread.IsClosed Then dbread.Close()
+        If Not dbCon Is Nothing Then dbCon.Close()
         EH.LogError(Err, "frmMain:LoadSpecialElements")
 
     End Sub
