@@ -375,7 +375,7 @@ EH:
         strErrDesc = ChkScaleNOChem(lngErrIDX)
         If VB.Trim(strErrDesc) > "" Then
             txtCaLeak.Text = ""
-            MsgBox("Enter leakage value for calcium ion.")
+            MsgBox(strErrDesc)
             txtCaLeak.Focus()
             Exit Sub
         End If
