@@ -210,7 +210,7 @@ errHandler:
                 Case "zh-CN"
                     Descs = "uid=" & goUnitSets.Item(i).ID
                     sValue = rm.GetString(Descs)
-                    Units.Add(New clsListItem(goUnitSets.Item(i).RName, CStr(goUnitSets.Item(i).ID)))
+                    Units.Add(New clsListItem(sValue, CStr(goUnitSets.Item(i).ID)))
             End Select
         Next i
         cboUnits.DataSource = Units
