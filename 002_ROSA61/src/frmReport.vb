@@ -90,10 +90,10 @@ Public Class frmReport
     End Sub
 
     Private Sub lnkPrintSetup_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkPrintSetup.LinkClicked
-        ' Page setup asks the user first; the print that follows skips the print dialog and uses
-        ' the settings just chosen.
+        ' Page setup asks the user first; the print dialog that follows lets the user confirm or
+        ' cancel the job, using the settings just chosen.
         AxWebBrowser2.ExecWB(SHDocVw.OLECMDID.OLECMDID_PAGESETUP, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_PROMPTUSER)
-        AxWebBrowser2.ExecWB(SHDocVw.OLECMDID.OLECMDID_PRINT, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_DONTPROMPTUSER)
+        AxWebBrowser2.ExecWB(SHDocVw.OLECMDID.OLECMDID_PRINT, SHDocVw.OLECMDEXECOPT.OLECMDEXECOPT_PROMPTUSER)
 
     End Sub
 
