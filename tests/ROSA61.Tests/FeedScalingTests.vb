@@ -256,6 +256,9 @@ Public Class FeedScalingTests
         Assert.Equal(8.5, o.Fed_Adjusted.pH)
         Assert.True(Conc(o.Fed_Adjusted, "NA") > Conc(o.WaterFed, "NA") AndAlso Conc(o.Fed_Adjusted, "CO3") > Conc(o.WaterFed, "CO3"))
         Assert.True(o.Fed_Adjusted.Equi_CO2 < o.WaterFed.Equi_CO2)
+        ' An acid can't hold the raised pH: the box says so, and the acid is taken with its ID.
+        Assert.StartsWith("pH value cannot be higher", oStart.Answering({DialogResult.OK}, Sub() oStart.Form.cboScalingDosingChem.SelectedIndex = 0)(0))
+        Assert.Equal(goRosa.GetDescID(goDosingChems, "H2SO4"), o.Dosing_Chem.ID)
 
         oStart.Run(Sub() oStart.Form.rbNoChem.Checked = True)
         oStart.Run(Sub() oStart.Form.cboScalingDosingChem.SelectedIndex = 0)      ' H2SO4

@@ -115,6 +115,7 @@ Public Class ProjectTests
         Dim oPass As cSystemPass = Project()(2).RO_System.Passes(1)
         oPass.feed_stream.Flow.Value = 100
         oPass.Stages(1).BoosterPump.Pressure.Value = 150
+        oPass.permeate_stream.Flow.Value = 75
 
         oStart.Run(Sub()
                        oStart.Form.cboUnits.SelectedIndex = 2      ' Metric (m³/h, bar)
@@ -123,6 +124,7 @@ Public Class ProjectTests
         Assert.Equal(22.71, oPass.feed_stream.Flow.Value, 2)
         Assert.Equal(10.34, oPass.Stages(1).BoosterPump.Pressure.Value, 2)
         Assert.Equal(77.0, Project()(2).WaterFed.Temperature.Value, 1)
+        Assert.Equal(getFormatedNum(oPass.permeate_stream.Flow.Value), oStart.Form.txtConfigPermFlow.Text)
 
         oStart.Run(Sub()
                        oStart.Form.cboUnits.SelectedIndex = 0

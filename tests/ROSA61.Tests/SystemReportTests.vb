@@ -300,6 +300,12 @@ Public Class SystemReportTests
             Assert.Equal(150.0, .PressureVessels(1).feed_stream.Pressure.Value + .PressDropInPlumbing.Value, 1)
             Assert.Equal(10.0, .permeate_stream.Pressure.Value, 1)
         End With
+        ' In bar the limit stays the same pressure: 150 bar is about 2175 psi, refused and not kept.
+        Answering(Sub() oStart.Form.cboUnits.SelectedIndex = 2)
+        Dim dPress As Double = Sys().Passes(1).Stages(1).BoosterPump.Pressure.Value
+        Assert.Equal({"The requested applied pressure was substantially higher than maximum recommended operating pressure."}, Type(oStart.Form.txtFeedPress, "150"))
+        Assert.Equal(dPress, Sys().Passes(1).Stages(1).BoosterPump.Pressure.Value)
+        Answering(Sub() oStart.Form.cboUnits.SelectedIndex = 0)
         Assert.Equal(0, EH.colMsg.Count)
     End Sub
 
