@@ -1,5 +1,5 @@
 ' Stands in for Dart PowerTCP Zip (Dart.PowerTCP.Zip): the Archive and ArchiveItem members that
-' ZipFile.vb and frmMain.16.vb call, doing the zip work through System.IO.Compression.
+' ZipFile.vb and frmMain.LoadTabsAndPasses.vb call, doing the zip work through System.IO.Compression.
 
 Namespace Global.Dart.PowerTCP.Zip
 
