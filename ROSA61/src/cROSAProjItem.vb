@@ -65,10 +65,10 @@ eh:
         Dim dA_KSP As Double
         Dim dB_KSP As Double
         Dim dC_KSP As Double
-        Dim dCa As Double
+        Dim dCation As Double
         Dim dKsp As Double
         Dim dAnion As Double
-        Dim iCa_Index As Short
+        Dim iCation_Index As Short
         Dim iAnion_Index As Short
         Dim iSt As Short
         Dim oS As cSolute
@@ -113,11 +113,11 @@ eh:
         ' 0.00008 = 0.000296.
         oS.Concentration.Value = dA_KSP * dChartIS * dChartIS + dB_KSP * dChartIS + dC_KSP
         If oS.Concentration.Value > 0 Then
-            iCa_Index = oW.fdSoluteIndex("Ca")
-            If iCa_Index > 0 AndAlso oW.Impurities.Item(iCa_Index).Component.Charge <> 0 Then
+            iCation_Index = oW.fdSoluteIndex("Ca")
+            If iCation_Index > 0 AndAlso oW.Impurities.Item(iCation_Index).Component.Charge <> 0 Then
                 ' Dividing Equiv_Conc by the charge and by 1000 gives a molar value. For example,
                 ' 4 with charge 2 gives 0.002.
-                dCa = oW.Impurities.Item(iCa_Index).Equiv_Conc.Value / oW.Impurities.Item(iCa_Index).Component.Charge / 1000.0#
+                dCation = oW.Impurities.Item(iCation_Index).Equiv_Conc.Value / oW.Impurities.Item(iCation_Index).Component.Charge / 1000.0#
             End If
             iAnion_Index = oW.fdSoluteIndex("SO4")
             If iAnion_Index > 0 AndAlso oW.Impurities.Item(iAnion_Index).Component.Charge <> 0 Then
@@ -129,7 +129,7 @@ eh:
                 ' Percent saturation is the ion product over (Ksp x safety factor), times 100.
                 ' With Ca and SO4 at 0.002 each, Ksp 0.000296 and factor 1, that is 0.000004 /
                 ' 0.000296 x 100, about 1.35%.
-                oS.Equiv_Conc.Value = dCa * dAnion / (oS.Concentration.Value * dKsp) * 100.0#
+                oS.Equiv_Conc.Value = dCation * dAnion / (oS.Concentration.Value * dKsp) * 100.0#
             End If
         Else
             oS.Concentration.Value = 0.0#
@@ -163,17 +163,17 @@ eh:
             oS.Concentration.Value = dA_KSP * dChartIS * dChartIS + dB_KSP * dChartIS + dC_KSP
         End If
         If oS.Concentration.Value > 0 Then
-            dCa = 0
-            iCa_Index = oW.fdSoluteIndex("Ba")
-            If iCa_Index > 0 Then
-                dCa = oW.Impurities.Item(iCa_Index).Equiv_Conc.Value / oW.Impurities.Item(iCa_Index).Component.Charge / 1000.0#
+            dCation = 0
+            iCation_Index = oW.fdSoluteIndex("Ba")
+            If iCation_Index > 0 Then
+                dCation = oW.Impurities.Item(iCation_Index).Equiv_Conc.Value / oW.Impurities.Item(iCation_Index).Component.Charge / 1000.0#
             End If
             iAnion_Index = oW.fdSoluteIndex("SO4")
             If iAnion_Index > 0 Then
                 dAnion = oW.Impurities.Item(iAnion_Index).Equiv_Conc.Value / System.Math.Abs(oW.Impurities.Item(iAnion_Index).Component.Charge) / 1000.0#
             End If
             If (oS.Concentration.Value > 0#) And (dKsp > 0#) Then
-                oS.Equiv_Conc.Value = dCa * dAnion / (oS.Concentration.Value * dKsp) * 100.0#
+                oS.Equiv_Conc.Value = dCation * dAnion / (oS.Concentration.Value * dKsp) * 100.0#
             End If
         Else
             oS.Concentration.Value = 0.0#
@@ -204,14 +204,14 @@ eh:
         End If
         oS.Concentration.Value = dA_KSP * dChartIS * dChartIS + dB_KSP * dChartIS + dC_KSP
         If oS.Concentration.Value > 0 Then
-            dCa = 0
-            iCa_Index = oW.fdSoluteIndex("Sr")
-            If iCa_Index > 0 Then
-                dCa = oW.Impurities.Item(iCa_Index).Equiv_Conc.Value / oW.Impurities.Item(iCa_Index).Component.Charge / 1000.0#
+            dCation = 0
+            iCation_Index = oW.fdSoluteIndex("Sr")
+            If iCation_Index > 0 Then
+                dCation = oW.Impurities.Item(iCation_Index).Equiv_Conc.Value / oW.Impurities.Item(iCation_Index).Component.Charge / 1000.0#
             End If
             ' SrSO4 reads no sulfate of its own. dAnion still holds the SO4 molarity set by the
             ' blocks above, so those blocks must stay ahead of this one.
-            oS.Equiv_Conc.Value = dCa * dAnion / (oS.Concentration.Value * dKsp) * 100.0#
+            oS.Equiv_Conc.Value = dCation * dAnion / (oS.Concentration.Value * dKsp) * 100.0#
         Else
             oS.Concentration.Value = 0.0#
         End If
@@ -235,18 +235,18 @@ eh:
         'Set Ksp = 5.2 * 10 ^ -11
         oS.Concentration.Value = 0.000000000052
         If oS.Concentration.Value > 0 Then
-            dCa = 0
+            dCation = 0
             dAnion = 0
-            iCa_Index = oW.fdSoluteIndex("Ca")
-            If iCa_Index > 0 Then
-                dCa = oW.Impurities.Item(iCa_Index).Equiv_Conc.Value / oW.Impurities.Item(iCa_Index).Component.Charge / 1000.0#
+            iCation_Index = oW.fdSoluteIndex("Ca")
+            If iCation_Index > 0 Then
+                dCation = oW.Impurities.Item(iCation_Index).Equiv_Conc.Value / oW.Impurities.Item(iCation_Index).Component.Charge / 1000.0#
             End If
             iAnion_Index = oW.fdSoluteIndex("F")
             If iAnion_Index > 0 Then
                 dAnion = oW.Impurities.Item(iAnion_Index).Equiv_Conc.Value / System.Math.Abs(oW.Impurities.Item(iAnion_Index).Component.Charge) / 1000.0#
             End If
             ' The CaF2 ion product is [Ca][F]^2, since fluoride counts twice per formula unit.
-            oS.Equiv_Conc.Value = dCa * dAnion * dAnion / (oS.Concentration.Value * dKsp) * 100.0#
+            oS.Equiv_Conc.Value = dCation * dAnion * dAnion / (oS.Concentration.Value * dKsp) * 100.0#
         Else
             oS.Concentration.Value = 0.0#
             oS.Equiv_Conc.Value = 0.0#
@@ -280,14 +280,14 @@ eh:
             oS.Concentration.Value = oS.Concentration.Value * 0.0087 * System.Math.Exp(0.6042 * oW.pH)
         End If
         If oS.Concentration.Value > 0 Then
-            dCa = 0
-            iCa_Index = oW.fdSoluteIndex("SiO2")
-            If iCa_Index > 0 Then
+            dCation = 0
+            iCation_Index = oW.fdSoluteIndex("SiO2")
+            If iCation_Index > 0 Then
                 ' SiO2 is compared by mass concentration, not molarity, to match the mg/L
                 ' solubility above.
-                dCa = oW.Impurities.Item(iCa_Index).Concentration.Value
+                dCation = oW.Impurities.Item(iCation_Index).Concentration.Value
             End If
-            oS.Equiv_Conc.Value = dCa / (oS.Concentration.Value * dKsp) * 100.0#
+            oS.Equiv_Conc.Value = dCation / (oS.Concentration.Value * dKsp) * 100.0#
         End If
         oW.SaturatedChems.Add(oS, CStr(oS.ID), "cROSAProjItem:CalcSaturation")
         'Mg(OH)2
@@ -314,16 +314,16 @@ eh:
         dChartIS = oW.IonStrength
         oS.Concentration.Value = dA_KSP * dChartIS * dChartIS + dB_KSP * dChartIS + dC_KSP
         If oS.Concentration.Value > 0 Then
-            dCa = 0
-            iCa_Index = oW.fdSoluteIndex("Mg")
-            If iCa_Index > 0 Then
-                dCa = oW.Impurities.Item(iCa_Index).Equiv_Conc.Value / oW.Impurities.Item(iCa_Index).Component.Charge / 1000.0#
+            dCation = 0
+            iCation_Index = oW.fdSoluteIndex("Mg")
+            If iCation_Index > 0 Then
+                dCation = oW.Impurities.Item(iCation_Index).Equiv_Conc.Value / oW.Impurities.Item(iCation_Index).Component.Charge / 1000.0#
             End If
             iAnion_Index = oW.fdSoluteIndex("OH")
             ' [OH-] comes from pH as 10^(pH-14), so pH 10 gives 1E-4. It counts squared in the ion
             ' product.
             dAnion = 10 ^ (oW.pH - 14)
-            oS.Equiv_Conc.Value = dCa * dAnion * dAnion / (oS.Concentration.Value * dKsp) * 100.0#
+            oS.Equiv_Conc.Value = dCation * dAnion * dAnion / (oS.Concentration.Value * dKsp) * 100.0#
         Else
             oS.Concentration.Value = 0.0#
             oS.Equiv_Conc.Value = 0.0#
@@ -819,10 +819,10 @@ eh:
         Dim iJ As Short
         Dim dBalanceConc As Double
         Dim dSoluteConc As Double
-        Dim dConc As Double
-        Dim dFH As Double
+        Dim dH As Double
+        Dim dOH As Double
         Dim dIonConc() As Double = New Double(18) {}
-        Dim dPH As Double
+        Dim dTemperature As Double
         Dim iFI_MXFeed As Short
         Dim iiP As Short 'Point to the imurties of the index of the feed stream which posses maximum imprities
         Dim iP As Short
@@ -880,17 +880,17 @@ eh:
                 oSoluteT(ii) = New cSolute
                 oSoluteT(ii).Component = mvarWaterFeeds.Item(iiP).Impurities.Item(ii).Component
             Next ii
-            dConc = 0
-            dFH = 0
-            dPH = 0
+            dH = 0
+            dOH = 0
+            dTemperature = 0
             For iP = 1 To mvarWaterFeeds.Count
                 oW = mvarWaterFeeds.Item(iP)
-                ' dConc sums fraction-weighted [H+], dFH sums fraction-weighted [OH-], and dPH
+                ' dH sums fraction-weighted [H+], dOH sums fraction-weighted [OH-], and dTemperature
                 ' sums fraction-weighted temperature. The temperature is a weighted mean only when
                 ' the fractions add up to 1.
-                dConc += 10 ^ -(oW.pH) * oW.Feeding_Fraction
-                dFH += (10 ^ (oW.pH - 14)) * oW.Feeding_Fraction
-                dPH += oW.Temperature.Value * oW.Feeding_Fraction
+                dH += 10 ^ -(oW.pH) * oW.Feeding_Fraction
+                dOH += (10 ^ (oW.pH - 14)) * oW.Feeding_Fraction
+                dTemperature += oW.Temperature.Value * oW.Feeding_Fraction
                 For iJ = 1 To oW.Impurities.Count
                     oS = oW.Impurities.Item(iJ)
                     For ii = 1 To iFI_MXFeed
@@ -919,15 +919,15 @@ eh:
                 Next iJ
             Next iP
             Dim dConcDiff As Double
-            dConcDiff = dFH - dConc
+            dConcDiff = dOH - dH
             ' Solves [H+]^2 + dConcDiff*[H+] - Kw = 0 with Kw = 1E-14. This keeps the
             ' fraction-weighted excess of H+ over OH- while the product of the two stays at Kw.
             ' Feeds at pH 6 and pH 8, each at fraction 0.5, give 5.05E-7 on both sides, so the
             ' difference is 0, [H+] is 1E-7 and the pH is 7.
-            dConc = (-dConcDiff + System.Math.Sqrt(dConcDiff * dConcDiff + 0.00000000000004)) / 2
-            dFH = 0.00000000000001 / dConc
-            mvarWaterFed.pH = -System.Math.Log(dConc) / System.Math.Log(10)
-            mvarWaterFed.Temperature.Value = dPH
+            dH = (-dConcDiff + System.Math.Sqrt(dConcDiff * dConcDiff + 0.00000000000004)) / 2
+            dOH = 0.00000000000001 / dH
+            mvarWaterFed.pH = -System.Math.Log(dH) / System.Math.Log(10)
+            mvarWaterFed.Temperature.Value = dTemperature
             For ii = 1 To iFI_MXFeed
                 ' Only slots with a component ID go into WaterFed, each keyed by that ID.
                 If oSoluteT(ii).Component.ID > 0 Then
@@ -939,10 +939,10 @@ eh:
                 ' OH is filled only when the mix left it at zero. Both branches give Kw/[H+],
                 ' which is multiplied by WM x 1000.
                 If mvarWaterFed.Impurities.Item(iiP).Concentration.Value = 0 Then
-                    If dConc > dFH Then
+                    If dH > dOH Then
                         mvarWaterFed.Impurities.Item(iiP).Concentration.Value = 10 ^ (mvarWaterFed.pH - 14) * (mvarWaterFed.Impurities.Item(iiP).Component.WM.Value * 1000)
                     Else
-                        mvarWaterFed.Impurities.Item(iiP).Concentration.Value = dFH * mvarWaterFed.Impurities.Item(iiP).Component.WM.Value * 1000
+                        mvarWaterFed.Impurities.Item(iiP).Concentration.Value = dOH * mvarWaterFed.Impurities.Item(iiP).Component.WM.Value * 1000
                     End If
                 End If
             End If

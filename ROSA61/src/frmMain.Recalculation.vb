@@ -263,7 +263,7 @@ ErrHandler:
 		Dim iSolId As Short
 		Dim dblBfrac As Double
 		Dim dblTemp As Double
-		Dim dblOHplus As Double
+		Dim dblEquivWeight As Double
 		Dim oFeed As New cROSAFeed
 		Dim sBO2 As Short
 		
@@ -335,11 +335,11 @@ ErrHandler:
 								' mg/L = meq/L × WM / |charge|, e.g. 2 meq/L Ca gives 2 × 20.04 =
 								' 40.08. Neutral species are skipped, which avoids dividing by
 								' zero.
-								dblOHplus = o.Impurities.Item(i).Component.WM.Value / Math.Abs(o.Impurities.Item(i).Component.Charge)
+								dblEquivWeight = o.Impurities.Item(i).Component.WM.Value / Math.Abs(o.Impurities.Item(i).Component.Charge)
 								If Trim(mstrEqConc(i)) = Trim(IonT.IonTable.Rows(iSolId)("COL_MAT_CONC_MEGL")) Then Exit For
 								If IsNumeric(IonT.IonTable.Rows(iSolId)("COL_MAT_CONC_MEGL")) Then
 									cnstCACO3 = IonT.IonTable.Rows(iSolId)("COL_MAT_CONC_MEGL")
-									IonConc = cnstCACO3 * dblOHplus
+									IonConc = cnstCACO3 * dblEquivWeight
 									o.Impurities.Item(i).Concentration.Value = IonConc
 									blnChanged = True
 								End If
