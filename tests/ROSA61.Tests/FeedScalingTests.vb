@@ -3,7 +3,7 @@ Imports C1.Win.C1TrueDBGrid
 Imports Xunit
 
 ''' <summary>
-''' The feed water and scaling jobs (jobs.md 10 to 16) through the main window's own procedures, on
+''' The feed water and scaling jobs through the main window's own procedures, on
 ''' a brackish well water typed into the ion grid as a user does.
 ''' </summary>
 <Collection("Program")>

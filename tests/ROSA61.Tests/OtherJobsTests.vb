@@ -5,7 +5,7 @@ Imports Microsoft.Office.Interop
 Imports Xunit
 
 ''' <summary>
-''' The remaining jobs (jobs.md 27 to 36) through the main window's own procedures: the EVA export,
+''' The remaining jobs through the main window's own procedures: the EVA export,
 ''' user data, folder options, the error manager's upload, the welcome screen and About. The user
 ''' settings they change are put back after each test.
 ''' </summary>

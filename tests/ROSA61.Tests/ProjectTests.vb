@@ -4,7 +4,7 @@ Imports System.Xml
 Imports Xunit
 
 ''' <summary>
-''' The project jobs (jobs.md 2 to 9) through the main window's own procedures: new, save and open
+''' The project jobs through the main window's own procedures: new, save and open
 ''' again, cases, unit sets.
 ''' </summary>
 <Collection("Program")>

@@ -4,7 +4,7 @@ Imports System.Xml
 Imports Xunit
 
 ''' <summary>
-''' System configuration, the calculation and the report (jobs.md 17 to 26) through the main
+''' System configuration, the calculation and the report through the main
 ''' window's own procedures, as a user enters them.
 ''' </summary>
 <Collection("Program")>
