@@ -172,7 +172,7 @@ Err_Hand:
             oS.Stage_Name = "Stage " & intLast + 1
             ' The new stage is fed from the previous stage through type 202 with that stage's ID.
             ' RmStageinPass matches the same pair when it looks for divergences.
-            oS.Feed_source_type = 202
+            oS.Feed_source_type = STAGE_CONCENTRATE_OUTPUT
             oS.Feed_source_Idx = oPass.Stages.Item(CStr(intLast)).ID
         Else
             oS.ID = 1
@@ -274,9 +274,9 @@ Err_Hand:
             If intNum > oPass.Stages.Count Then intNum = CShort(oPass.Stages.Count)
 
             ' This section is for cleaning up the concentrate stream containing two flows ( divergence)
-            If oS.Concentrate_destination_type <> 400 Then ' if stream was part of a divergence
+            If oS.Concentrate_destination_type <> DIVERGENCE_FEED Then ' if stream was part of a divergence
                 For intCnt = 1 To oPass.Stages.Count
-                    If oPass.Stages.Item(CStr(intCnt)).Concentrate_Destination_Idx = oS.ID And oPass.Stages.Item(CStr(intCnt)).Concentrate_destination_type = 200 Then
+                    If oPass.Stages.Item(CStr(intCnt)).Concentrate_Destination_Idx = oS.ID And oPass.Stages.Item(CStr(intCnt)).Concentrate_destination_type = STAGE_FEED Then
                         oPass.Stages.Item(CStr(intCnt)).Concentrate_destination_type = oS.Concentrate_destination_type
                         oPass.Stages.Item(CStr(intCnt)).Concentrate_Destination_Idx = oS.Concentrate_Destination_Idx
                     End If
@@ -286,7 +286,7 @@ Err_Hand:
             blnFnd = False
             ' Concentrat out and feed1 of convergence
             For intCnt = 1 To oPass.Convergences.Count
-                If (oPass.Convergences.Item(intCnt).Feed1_source_type = 302 Or oPass.Convergences.Item(intCnt).Feed1_source_type = 201) And (oPass.Convergences.Item(intCnt).Feed2_source_type = 201 And oPass.Convergences.Item(intCnt).Feed2_source_Idx = oS.ID) Then
+                If (oPass.Convergences.Item(intCnt).Feed1_source_type = CONVERGENCE_OUTPUT Or oPass.Convergences.Item(intCnt).Feed1_source_type = STAGE_PERMEATE_OUTPUT) And (oPass.Convergences.Item(intCnt).Feed2_source_type = STAGE_PERMEATE_OUTPUT And oPass.Convergences.Item(intCnt).Feed2_source_Idx = oS.ID) Then
                     blnFnd = True
                 End If
                 If blnFnd Then
@@ -303,7 +303,7 @@ Err_Hand:
                 ' convergence (type 302) or a stage permeate (type 300), is pointed at that
                 ' convergence's own output. Only the first match is relinked.
                 For intCnt = 1 To oPass.Convergences.Count
-                    If oPass.Convergences.Item(intCnt).Out_Destination_Idx = oC.ID And oPass.Convergences.Item(intCnt).Out_Destination_type = 302 Then
+                    If oPass.Convergences.Item(intCnt).Out_Destination_Idx = oC.ID And oPass.Convergences.Item(intCnt).Out_Destination_type = CONVERGENCE_OUTPUT Then
                         blnFnd = True
                         oPass.Convergences.Item(intCnt).Out_Destination_Idx = oC.Out_Destination_Idx
                         oPass.Convergences.Item(intCnt).Out_Destination_type = oC.Out_Destination_type
@@ -313,7 +313,7 @@ Err_Hand:
 
                 If Not blnFnd Then
                     For intCnt = 1 To oPass.Stages.Count
-                        If oPass.Stages.Item(CStr(intCnt)).permeate_destination_type = 300 And oPass.Stages.Item(CStr(intCnt)).Permeate_Destination_Idx = oC.ID Then
+                        If oPass.Stages.Item(CStr(intCnt)).permeate_destination_type = CONVERGENCE_FEED1 And oPass.Stages.Item(CStr(intCnt)).Permeate_Destination_Idx = oC.ID Then
                             oPass.Stages.Item(CStr(intCnt)).Permeate_Destination_Idx = oC.Out_Destination_Idx
                             oPass.Stages.Item(CStr(intCnt)).permeate_destination_type = oC.Out_Destination_type
                             Exit For
@@ -326,7 +326,7 @@ Err_Hand:
             ' A divergence fed by the removed stage (type 202) is dropped, and its Out2
             ' destination becomes the concentrate destination of the new last stage.
             For intCnt = 1 To oPass.Divergences.Count
-                If oPass.Divergences.Item(intCnt).Feed_source_type = 202 And oPass.Divergences.Item(intCnt).Feed_source_Idx = oS.ID Then
+                If oPass.Divergences.Item(intCnt).Feed_source_type = STAGE_CONCENTRATE_OUTPUT And oPass.Divergences.Item(intCnt).Feed_source_Idx = oS.ID Then
                     oD = oPass.Divergences.Item(intCnt)
                     oPass.Divergences.Remove(intCnt)
                     oPass.Stages.Item(CStr(intNum)).Concentrate_destination_type = oD.Out2_Destination_type
@@ -340,7 +340,7 @@ Err_Hand:
                 blnFnd = False
                 ' feed1 and feed2 of connvergence
                 For intCnt = 1 To oPass.Convergences.Count
-                    If oPass.Convergences.Item(intCnt).Feed2_source_type = 401 And oPass.Convergences.Item(intCnt).Feed2_source_Idx = oD.ID Then
+                    If oPass.Convergences.Item(intCnt).Feed2_source_type = DIVERGENCE_OUTPUT1 And oPass.Convergences.Item(intCnt).Feed2_source_Idx = oD.ID Then
                         oC = oPass.Convergences.Item(intCnt)
                         oPass.Convergences.Remove(intCnt)
                         blnFnd = True
@@ -351,10 +351,10 @@ Err_Hand:
                 If blnFnd Then
                     ' stage feed1
                     For intCnt = 1 To oPass.Stages.Count
-                        If oPass.Stages.Item(CStr(intCnt)).Feed_source_Idx = oC.ID And oPass.Stages.Item(CStr(intCnt)).Feed_source_type = 302 Then
+                        If oPass.Stages.Item(CStr(intCnt)).Feed_source_Idx = oC.ID And oPass.Stages.Item(CStr(intCnt)).Feed_source_type = CONVERGENCE_OUTPUT Then
                             oPass.Stages.Item(CStr(intCnt)).Feed_source_Idx = oC.Feed1_source_Idx
                             oPass.Stages.Item(CStr(intCnt)).Feed_source_type = oC.Feed1_source_type
-                        ElseIf oPass.Stages.Item(CStr(intCnt)).Concentrate_Destination_Idx = oC.ID And oPass.Stages.Item(CStr(intCnt)).Concentrate_destination_type = 300 Then
+                        ElseIf oPass.Stages.Item(CStr(intCnt)).Concentrate_Destination_Idx = oC.ID And oPass.Stages.Item(CStr(intCnt)).Concentrate_destination_type = CONVERGENCE_FEED1 Then
                             oPass.Stages.Item(CStr(intCnt)).Concentrate_Destination_Idx = oC.Out_Destination_Idx
                             oPass.Stages.Item(CStr(intCnt)).Concentrate_destination_type = oC.Out_Destination_type
                         End If

@@ -257,10 +257,10 @@ ErrHandler:
             ' the pass before it.
             oProjItem.RO_System.Passes(i).Feed_source_Idx = i - 1
             If i = 1 Then
-                oProjItem.RO_System.Passes(i).Feed_source_type = 212
+                oProjItem.RO_System.Passes(i).Feed_source_type = TANK_FEED
 
             Else
-                oProjItem.RO_System.Passes(i).Feed_source_type = 211
+                oProjItem.RO_System.Passes(i).Feed_source_type = PASS_FEED
             End If
         Next
 
@@ -291,7 +291,7 @@ ErrHandler:
                 End If
             ElseIf nConv > 0 Then
                 oProjItem.RO_System.Passes(i).Convergences(nConv).Out_Destination_Idx = oProjItem.RO_System.Passes(i + 1).ID
-                oProjItem.RO_System.Passes(i).Convergences(nConv).Out_Destination_type = 111
+                oProjItem.RO_System.Passes(i).Convergences(nConv).Out_Destination_type = PASS_PERMEATE_OUTPUT
             End If
 
             ' Assign all Stage-vessel combinations for this pass' concentrate Convergence Point

@@ -504,7 +504,7 @@ errHandler:
             Else
                 ' Out_Destination_Idx is used as a position in oSys.Passes, so it must lie between
                 ' 1 and Passes.Count.
-                If (oSys.Convergences.Item(i).Out_Destination_type = 211) And ((oSys.Convergences.Item(i).Feed2_source_type = 401) Or (oSys.Convergences.Item(i).Feed2_source_type = 402)) Then
+                If (oSys.Convergences.Item(i).Out_Destination_type = PASS_FEED) And ((oSys.Convergences.Item(i).Feed2_source_type = DIVERGENCE_OUTPUT1) Or (oSys.Convergences.Item(i).Feed2_source_type = DIVERGENCE_OUTPUT2)) Then
                     k = oSys.Convergences.Item(i).Out_Destination_Idx
                     With oSys.Convergences.Item(i).Coordinate
                         .Width = WIGET_WIDTH
@@ -522,7 +522,7 @@ errHandler:
                         oSys.Convergences.Item(i).Coordinate.Left_Renamed = oSys.Passes.Item(k).Stages.Item(CStr(1)).Coordinate.Left_Renamed - 400
                     End If
 
-                ElseIf (oSys.Convergences.Item(i).Out_Destination_type = 212) And ((oSys.Convergences.Item(i).Feed2_source_type = 401) Or (oSys.Convergences.Item(i).Feed2_source_type = 402)) Then
+                ElseIf (oSys.Convergences.Item(i).Out_Destination_type = TANK_FEED) And ((oSys.Convergences.Item(i).Feed2_source_type = DIVERGENCE_OUTPUT1) Or (oSys.Convergences.Item(i).Feed2_source_type = DIVERGENCE_OUTPUT2)) Then
 
                     k = oSys.Convergences.Item(i).Out_Destination_Idx
                     ' This case is only placed when the target pass has stages; otherwise its
@@ -535,7 +535,7 @@ errHandler:
                             .Left_Renamed = oSys.Passes.Item(k).Coordinate.Left_Renamed - 400
                         End With
                     End If
-                ElseIf (oSys.Convergences.Item(i).Out_Destination_type = 102) Then
+                ElseIf (oSys.Convergences.Item(i).Out_Destination_type = SYSTEM_CONCENTRATE_OUTPUT) Then
                 End If
             End If
         Next
@@ -545,7 +545,7 @@ errHandler:
             If blnPassOnly Then
                 frdSetCoordinate(oSys.Divergences.Item(i), oRect)
             Else
-                If oSys.Divergences.Item(i).Feed_source_type = 121 And ((oSys.Divergences.Item(i).Out1_Destination_type = 301) Or (oSys.Divergences.Item(i).Out2_Destination_type = 301)) Then
+                If oSys.Divergences.Item(i).Feed_source_type = PASS_CONCENTRATE_OUTPUT And ((oSys.Divergences.Item(i).Out1_Destination_type = CONVERGENCE_FEED2) Or (oSys.Divergences.Item(i).Out2_Destination_type = CONVERGENCE_FEED2)) Then
                     ' Feed_source_Idx is used as a position in oSys.Passes, and the splitter hangs
                     ' under that pass's last stage, so SetPassCoordinates must already have placed
                     ' the stages.
@@ -666,7 +666,7 @@ errHandler:
             If i > 1 Then
                 'Setting Converg
                 For j = 1 To oPass.Convergences.Count
-                    If (oPass.Convergences.Item(j).Feed1_source_type = 201) And (oPass.Convergences.Item(j).Feed2_source_type = 201) Then
+                    If (oPass.Convergences.Item(j).Feed1_source_type = STAGE_PERMEATE_OUTPUT) And (oPass.Convergences.Item(j).Feed2_source_type = STAGE_PERMEATE_OUTPUT) Then
                         'Feed flow
                         If (oPass.Convergences.Item(j).Feed1_source_Idx = oPass.Stages.Item(i - 1).ID) And (oPass.Convergences.Item(j).Feed2_source_Idx = oPass.Stages.Item(i).ID) Then
                             oPass.Convergences.Item(j).Coordinate.Width = WIGET_WIDTH
@@ -674,7 +674,7 @@ errHandler:
                             oPass.Convergences.Item(j).Coordinate.Left_Renamed = oPass.Stages.Item(i).Coordinate.Left_Renamed + oPass.Stages.Item(i).Coordinate.Width + 400
                             oPass.Convergences.Item(j).Coordinate.Top = oPass.Stages.Item(i - 1).Coordinate.Top - oPass.Convergences.Item(j).Coordinate.Height
                         End If
-                    ElseIf (oPass.Convergences.Item(j).Feed1_source_type = 302) And (oPass.Convergences.Item(j).Feed2_source_type = 201) Then
+                    ElseIf (oPass.Convergences.Item(j).Feed1_source_type = CONVERGENCE_OUTPUT) And (oPass.Convergences.Item(j).Feed2_source_type = STAGE_PERMEATE_OUTPUT) Then
 
                         'Setup recycle flow line
                         If oPass.Convergences.Item(j).Feed2_source_Idx = oPass.Stages.Item(i).ID Then
@@ -694,7 +694,7 @@ errHandler:
                                 End If
                             Next
                         End If
-                    ElseIf (oPass.Convergences.Item(j).Out_Destination_type = 200) Then
+                    ElseIf (oPass.Convergences.Item(j).Out_Destination_type = STAGE_FEED) Then
 
                         ' Out_Destination_Idx is used as a position in oPass.Stages.
                         If oPass.Convergences.Item(j).Out_Destination_Idx = 1 Then
@@ -713,7 +713,7 @@ errHandler:
                             ' Feeds into later stages sit 600 units to the left, further out than
                             ' the 400 used before stage 1.
                             oPass.Convergences.Item(j).Coordinate.Left_Renamed = oPass.Stages.Item(m).Coordinate.Left_Renamed - 600
-                            If oPass.Convergences.Item(j).Feed1_source_type = 401 Then
+                            If oPass.Convergences.Item(j).Feed1_source_type = DIVERGENCE_OUTPUT1 Then
                                 ' Feed1_source_Idx is used as a position in oPass.Divergences, and
                                 ' that splitter's Top must already be set.
                                 oPass.Convergences.Item(j).Coordinate.Top = oPass.Divergences.Item(oPass.Convergences.Item(j).Feed1_source_Idx).Coordinate.Top
@@ -728,7 +728,7 @@ errHandler:
                 ' 1 stage unit system
                 For j = 1 To oPass.Convergences.Count
 
-                    If (oPass.Convergences.Item(j).Feed1_source_type = 201) And (oPass.Convergences.Item(j).Feed2_source_type = 201) Then
+                    If (oPass.Convergences.Item(j).Feed1_source_type = STAGE_PERMEATE_OUTPUT) And (oPass.Convergences.Item(j).Feed2_source_type = STAGE_PERMEATE_OUTPUT) Then
                         'Feed flow
                         If oPass.Stages.Count > 1 Then
                             If (oPass.Convergences.Item(j).Feed1_source_Idx = oPass.Stages.Item(i).ID) And (oPass.Convergences.Item(j).Feed2_source_Idx = oPass.Stages.Item(i + 1).ID) Then
@@ -738,7 +738,7 @@ errHandler:
                                 oPass.Convergences.Item(j).Coordinate.Top = oPass.Stages.Item(i).Coordinate.Top - oPass.Convergences.Item(j).Coordinate.Height
                             End If
                         End If
-                    ElseIf (oPass.Convergences.Item(j).Feed1_source_type = 302) And (oPass.Convergences.Item(j).Feed2_source_type = 201) Then
+                    ElseIf (oPass.Convergences.Item(j).Feed1_source_type = CONVERGENCE_OUTPUT) And (oPass.Convergences.Item(j).Feed2_source_type = STAGE_PERMEATE_OUTPUT) Then
                         If (oPass.Convergences.Item(j).Feed2_source_Idx = oPass.Stages.Item(i).ID) Then
                             'Setting up the feed -> pump
                             oPass.Convergences.Item(j).Coordinate.Width = WIGET_WIDTH
@@ -764,7 +764,7 @@ errHandler:
 
                 ' A splitter fed from stage i is centred under it, half a widget height below its
                 ' bottom edge.
-                If (oPass.Divergences.Item(j).Feed_source_type = 202) And (oPass.Divergences.Item(j).Feed_source_Idx = oPass.Stages.Item(i).ID) Then
+                If (oPass.Divergences.Item(j).Feed_source_type = STAGE_CONCENTRATE_OUTPUT) And (oPass.Divergences.Item(j).Feed_source_Idx = oPass.Stages.Item(i).ID) Then
                     'Setting up feed -> recircle
                     oPass.Divergences.Item(j).Coordinate.Width = WIGET_WIDTH
                     oPass.Divergences.Item(j).Coordinate.Height = WIGET_HEIGHT
@@ -772,7 +772,7 @@ errHandler:
                     'Setting up X
                     oPass.Divergences.Item(j).Coordinate.Left_Renamed = oPass.Stages.Item(i).Coordinate.Left_Renamed + ((oPass.Stages.Item(i).Coordinate.Width - oPass.Divergences.Item(j).Coordinate.Width) / 2)
                     oPass.Divergences.Item(j).Coordinate.Top = oPass.Stages.Item(i).Coordinate.Top + oPass.Stages.Item(i).Coordinate.Height + (oPass.Divergences.Item(j).Coordinate.Height / 2)
-                ElseIf (oPass.Divergences.Item(j).Feed_source_type = 401) Or (oPass.Divergences.Item(j).Feed_source_type = 402) Then
+                ElseIf (oPass.Divergences.Item(j).Feed_source_type = DIVERGENCE_OUTPUT1) Or (oPass.Divergences.Item(j).Feed_source_type = DIVERGENCE_OUTPUT2) Then
 
                     oPass.Divergences.Item(j).Coordinate.Width = WIGET_WIDTH
                     oPass.Divergences.Item(j).Coordinate.Height = WIGET_HEIGHT
@@ -788,7 +788,7 @@ errHandler:
         ' This runs after all stages are placed, so the stage keyed "1" has its final coordinates.
         For j = 1 To oPass.Convergences.Count
 
-            If (oPass.Convergences.Item(j).Feed1_source_type = 211) And (oPass.Convergences.Item(j).Feed2_source_type = 402) Then
+            If (oPass.Convergences.Item(j).Feed1_source_type = PASS_FEED) And (oPass.Convergences.Item(j).Feed2_source_type = DIVERGENCE_OUTPUT2) Then
                 oPass.Convergences.Item(j).Coordinate.Width = WIGET_WIDTH
                 oPass.Convergences.Item(j).Coordinate.Height = WIGET_HEIGHT
                 oPass.Convergences.Item(j).Coordinate.Left_Renamed = oPass.Stages.Item(CStr(1)).Coordinate.Left_Renamed - 400

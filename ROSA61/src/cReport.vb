@@ -1249,7 +1249,7 @@ ErrHandler:
                 iIndex = xPass.Permeate_Target_Idx
                 ' 111 equals PASS_PERMEATE_OUTPUT. When Feed1 comes from the pass permeate, the
                 ' bypass stream is the other feed.
-                If objSystem.Convergences.Item(iIndex).Feed1_source_type = 111 Then
+                If objSystem.Convergences.Item(iIndex).Feed1_source_type = PASS_PERMEATE_OUTPUT Then
                     FindStream = objSystem.Convergences.Item(iIndex).Feed2_Stream
                 Else
                     FindStream = objSystem.Convergences.Item(iIndex).Feed1_Stream
