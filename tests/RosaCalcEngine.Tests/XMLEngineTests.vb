@@ -28,24 +28,24 @@ Public Class XMLEngineTests
         Return lst
     End Function
 
-    Private Shared Function Stage(ByVal sID As String, ByVal nFeed As Integer, ByVal nPerm As Integer, ByVal nConc As Integer, ByVal oPump As XElement) As XElement
+    Private Shared Function Stage(ByVal sID As String, ByVal nFeed As Integer, ByVal nPerm As Integer, ByVal nConc As Integer, ByVal oPump As XElement, Optional ByVal nElements As Integer = 6) As XElement
         Return <stage id=<%= sID %>><feed stream=<%= nFeed %>/><permeate stream=<%= nPerm %>/><concentrate stream=<%= nConc %>/>
                    <pressureDropInPlumbing>0</pressureDropInPlumbing><permeateBackPressure>0</permeateBackPressure><%= oPump %>
                    <numberOfPressureVessels>2</numberOfPressureVessels>
-                   <pressureVessel><%= From i In Enumerable.Range(1, 6) Select <element elementConstruction="E8" membrane="M1"/> %></pressureVessel>
+                   <pressureVessel><%= From i In Enumerable.Range(1, nElements) Select <element elementConstruction="E8" membrane="M1"/> %></pressureVessel>
                </stage>
     End Function
 
     ''' <summary>
     ''' A brackish feed of 60 gpm into the given units, with streams 1 to nStreams.
     ''' </summary>
-    Private Shared Function RunSystem(ByVal nStreams As Integer, ByVal nPerm As Integer, ByVal nConc As Integer, ByVal oUnits As XElement(), ByRef Result As XmlDocument) As Collection
+    Private Shared Function RunSystem(ByVal nStreams As Integer, ByVal nPerm As Integer, ByVal nConc As Integer, ByVal oUnits As XElement(), ByRef Result As XmlDocument, Optional ByVal oPermeateTube As XElement() = Nothing) As Collection
         Dim x = <system Name="Test">
                     <soluteVector><%= Solutes("vector") %></soluteVector>
                     <elementConstruction name="E8"><effectiveSurfaceArea>37</effectiveSurfaceArea><brineThickness>0.0007</brineThickness>
                         <leafLength>0.9</leafLength><pathLength>0.9</pathLength><pressureDropCoefficient>1</pressureDropCoefficient>
                         <pressureDropExponent>-0.5</pressureDropExponent><polarizationCoefficient>1</polarizationCoefficient>
-                        <polarizationExponent>0.5</polarizationExponent></elementConstruction>
+                        <polarizationExponent>0.5</polarizationExponent><%= oPermeateTube %></elementConstruction>
                     <membrane name="M1"><Avalue>0.00007</Avalue><foulingFactor>1</foulingFactor><percentPolysulfoneSolids>15</percentPolysulfoneSolids>
                         <BforNa><%= Solutes("B") %></BforNa><BforMg><%= Solutes("B") %></BforMg><BforCa><%= Solutes("B") %></BforCa></membrane>
                     <%= From i In Enumerable.Range(1, nStreams) Select <stream id=<%= i %>/> %>
@@ -92,6 +92,21 @@ Public Class XMLEngineTests
         Assert.Equal(30, Flow(oResult, 2), 1)
         Assert.True(Conc(oResult, 2, "NA") < 0.05 * Conc(oResult, 1, "NA"))
         Assert.True(Conc(oResult, 3, "NA") > Conc(oResult, 1, "NA"))
+    End Sub
+
+    <Fact>
+    Public Sub OneElementVesselsTakeThePermeateThroughTheAdapterOnEveryStage()
+        ' With one element per vessel that element is the permeate outlet on odd and even stages
+        ' alike, so the stage number changes nothing.
+        Dim dPressure(1) As Double
+        For Each nStage As Integer In {1, 2}
+            Dim oResult As XmlDocument = Nothing
+            AssertNoFailure(RunSystem(3, 2, 3, {Stage("P1 S" & nStage, 1, 2, 3, <variablePump stream="2" setpoint="5" tolerance="0.01" efficiency="0.8"/>, 1)}, oResult,
+                                      {<PWTID>0.5</PWTID>, <PWTLength>40</PWTLength>, <interConnID>0.5</interConnID>, <interConnLength>6</interConnLength>,
+                                       <adapterID>1</adapterID>, <adapterLength>4</adapterLength>, <permOutletID>1</permOutletID>, <avgLengthFactor>0.5</avgLengthFactor>}))
+            dPressure(nStage - 1) = Val(oResult.SelectSingleNode("/system/stage/boostPressure").InnerText)
+        Next
+        Assert.Equal(dPressure(0), dPressure(1), 6)
     End Sub
 
     <Fact>
