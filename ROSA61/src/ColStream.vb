@@ -50,7 +50,7 @@ Public Class colStream
 	
 	Public Function Add(ByRef objNewMember As cWater, ByRef sKey As String) As Object
 		
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrHandler
 		' With an empty key the stream can be reached only by position. Any error in Add, such as
 		' a duplicate key, is raised to the caller.
 		If Len(sKey) = 0 Then
@@ -60,7 +60,7 @@ Public Class colStream
 		End If
 		
 		Exit Function 
-Err_Renamed: 
+ErrHandler: 
 		Err.Raise(Err.Number, Err.Source, Err.Description)
 	End Function 
 	

@@ -458,9 +458,9 @@ Public Class cROSAProject
         Dim e As Short
         Dim j As Short
 
-        ' Any error jumps to Err_Renamed and ends the dump where it failed. The last complete
+        ' Any error jumps to ErrHandler and ends the dump where it failed. The last complete
         ' section in the log shows how far it got.
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         PrintLine(LogFile, "")
         PrintLine(LogFile, "********************")
@@ -952,7 +952,7 @@ Public Class cROSAProject
         ' exception that never happened.
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         ' The description goes to the log and to EH.colMsg. The error is not raised again, so the
         ' caller sees a normal return even when the dump stopped early.
         PrintLine(LogFile, "*Exception cRosaProject.WriteContent: " & Err.Description)

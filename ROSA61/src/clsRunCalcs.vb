@@ -17,7 +17,7 @@ Public Class clsRunCalcs
         Dim strProject_Name As String
         Dim strRptFileNamePrefix As String
         Dim strReportExt As String
-        Dim zz As String
+        Dim sMsg As String
         Dim numRows As Integer
         Dim CalcScaling As Short
         Dim StgHasMemToBeAssigned As Boolean
@@ -81,8 +81,8 @@ Public Class clsRunCalcs
                 '     Calculate pHs for Feedwater System.
                 oProject.Item(nCurrentCase).Fed_Adjusted.CalcGasEquilibrium(cWater.CalEquilibrium.calCOO, numRows, strProject_Name)
                 oProject.Item(nCurrentCase).CpWaterData(oProject.Item(nCurrentCase).Fed_Adjusted, oProject.Item(nCurrentCase).RO_System.feed_stream, True)      'Transfer the water composition of the pH adjusted feedwater to RO_System.Feed_Stream
-                zz = "Calculation to be done with scaling feed[2]."
-                PrintLine(LogFile, zz)
+                sMsg = "Calculation to be done with scaling feed[2]."
+                PrintLine(LogFile, sMsg)
             Case Else    'calc scaling with feed[1]     'Data entered are based on pH unajusted feedwater, and ROSA will not adjust pH of the feedwater;
                 oProject.Item(nCurrentCase).AcidAdded.Value = 0
                 If oProject.Item(nCurrentCase).EnterIons = True Then    'If not Enter Ions, waters in the water Feed(ProjIndex) have already been balanced when feedwater was entered.
@@ -115,8 +115,8 @@ Public Class clsRunCalcs
                     oProject.Item(nCurrentCase).WaterFed.CalcGasEquilibrium(cWater.CalEquilibrium.calCOO, numRows, strProject_Name)
                     oProject.Item(nCurrentCase).CpWaterData(oProject.Item(nCurrentCase).WaterFed, oProject.Item(nCurrentCase).RO_System.feed_stream, True)
                 End If
-                zz = "Calculation to be done with original feedwater neither softened nor pH adjusted[1]."
-                PrintLine(LogFile, zz)
+                sMsg = "Calculation to be done with original feedwater neither softened nor pH adjusted[1]."
+                PrintLine(LogFile, sMsg)
         End Select
 
         ' Converts the case into calculation units before the engine runs. ConvUnitBackFromCalc
@@ -160,14 +160,14 @@ Public Class clsRunCalcs
         PrintLine(LogFile, "Returned from CalcEngine.")
         PrintLine(LogFile, "Messages from CalcEngine:")
         For jj = 1 To colMsgs.Count()
-            zz = CStr(colMsgs.Item(jj))
+            sMsg = CStr(colMsgs.Item(jj))
             ' A message starting with "*" marks a convergence failure. Each one is shown, but the
             ' loop still logs every message before the function stops.
-            If zz.StartsWith("*") Then
-                MessageBox.Show(zz, "Convergence Failure", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            If sMsg.StartsWith("*") Then
+                MessageBox.Show(sMsg, "Convergence Failure", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 blnConvergenceFailed = True
             End If
-            PrintLine(LogFile, CStr(jj) & ") " & zz)
+            PrintLine(LogFile, CStr(jj) & ") " & sMsg)
         Next jj
 
         ' The function returns False here without converting units back and without writing
@@ -193,17 +193,17 @@ Public Class clsRunCalcs
 
         ' System-wide notes such as ZeroFlux and the temperature warning are attached to pass 1.
         If oProject.Item(nCurrentCase).HasZeroFlux() = True Then
-            zz = "ZeroFlux"
-            oProject.Item(nCurrentCase).RO_System.Passes(1).DesignInfo.Add(zz)
+            sMsg = "ZeroFlux"
+            oProject.Item(nCurrentCase).RO_System.Passes(1).DesignInfo.Add(sMsg)
         End If
 
         d = goRosa.ConvertUnit(1, cROSAMain.QtyType.TemperatureUnit, oProject.Item(nCurrentCase).RO_System.feed_stream.Temperature.Value, oProject.Temperature_Unit, "RunCalcs")
         T = d
-        zz = chkTemperature(T, oProject.Temperature_Unit, StgHasMemToBeAssigned)
-        ' In VB, zz > "" is True for any non-empty string. A warning is added only if there is
+        sMsg = chkTemperature(T, oProject.Temperature_Unit, StgHasMemToBeAssigned)
+        ' In VB, sMsg > "" is True for any non-empty string. A warning is added only if there is
         ' text and chkTemperature also set the flag.
-        If zz > "" And StgHasMemToBeAssigned Then
-            oProject.Item(nCurrentCase).RO_System.Passes(1).DesignInfo.Add(zz)
+        If sMsg > "" And StgHasMemToBeAssigned Then
+            oProject.Item(nCurrentCase).RO_System.Passes(1).DesignInfo.Add(sMsg)
         End If
 
         RO_Sys = oProject.Item(nCurrentCase).RO_System

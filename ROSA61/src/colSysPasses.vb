@@ -24,7 +24,7 @@ Public Class colSysPasses
 	Default Public Property Item(ByVal vntIndexKey As Object) As cSystemPass
 		Get 
 			
-			On Error GoTo Err_Renamed
+			On Error GoTo ErrHandler
 			' An empty collection returns Nothing without a log entry. Other failed lookups are
 			' logged with the requested key.
 			If mCol.Count > 0 Then
@@ -32,7 +32,7 @@ Public Class colSysPasses
 				Item = mCol.Item(vntIndexKey)
 			End If 
 			Exit Property 
-Err_Renamed: 
+ErrHandler: 
 			PrintLine(LogFile, "*Exception in colSysPasses:Item(" & vntIndexKey & "): " & Err.Description)
 			
 		End Get 
