@@ -389,7 +389,6 @@ LocalErrHandler:
         Dim nCase As Short
         Dim nHCO3 As Short
         Dim sMsg As String
-        Dim cbo As ComboBox
         Dim i As Short, j As Short
 
         Dim oCase As cROSAProjItem
@@ -558,9 +557,7 @@ LocalErrHandler:
 
         '******Displays scaling information in tab in scaling frame.******
         If oCase.Dosing_Chem.RName > "" Then
-            cbo = cboScalingDosingChem
-            Call ShwComboText(cbo, 0, oCase.Dosing_Chem.RName)
-            cboScalingDosingChem = cbo
+            Call ShwComboText(cboScalingDosingChem, 0, oCase.Dosing_Chem.RName)
         Else
             cboScalingDosingChem.SelectedIndex = 0
         End If
