@@ -228,7 +228,7 @@ Public Class cSmartStage
         Me.Height = nHeight
         Me.Top = nTop
         Me.Left = nLeft
-        Me.Name = s     ' eg: P1Stage1
+        Me.Name = s     ' eg: P1S1
         sElement = sE
         sBaseProduct = sBaseProd
         nElements = nE
