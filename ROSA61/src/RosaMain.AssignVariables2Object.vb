@@ -65,7 +65,7 @@ Partial Module RosaMain
         Dim itx As Short, itxt As Short, intAarea As Short
         Dim intCon As Short, itds As Short, intPass As Short, intElement As Short, intEmpty As Short
         Dim objItem As New cROSAProjItem
-        Dim objPV As cPV, objStage As cStage, objPass As New cSystemPass, objElement As cElement
+        Dim objPV As cPV, objStage As cStage, objPass As cSystemPass, objElement As cElement
         Dim objStream As cWater, outstring As String, errMsg As String
         Dim strArea As String, strpUnit As String, strMv As String
         Dim strTemp As String, strFlow As String
@@ -75,35 +75,12 @@ Partial Module RosaMain
         Dim intErrCode As Integer
         Dim strHCO3 As String
 
-        ' One stage, one vessel and one element object are created here and created again for every
-        ' stage, vessel and element added in the loops below. objPass is likewise created again for
-        ' every pass.
-        objStage = New cStage
-        objPV = New cPV
-        objElement = New cElement
-
+        ' A new pass, stage, vessel and element object is created in the loops below for each one
+        ' added.
 
         'load the impurity data of each stream
-        goRosa.GetWaterImpurityDataXML(objElement.feed_stream, goConfigDB)
         ' Each stream gets the impurity list from the config database before any value is written
         ' into it.
-        goRosa.GetWaterImpurityDataXML(objElement.Concentrate_Stream, goConfigDB)
-        goRosa.GetWaterImpurityDataXML(objElement.permeate_stream, goConfigDB)
-
-        goRosa.GetWaterImpurityDataXML(objPV.feed_stream, goConfigDB)
-        goRosa.GetWaterImpurityDataXML(objPV.Concentrate_Stream, goConfigDB)
-        goRosa.GetWaterImpurityDataXML(objPV.permeate_stream, goConfigDB)
-
-        goRosa.GetWaterImpurityDataXML(objStage.feed_stream, goConfigDB)
-        goRosa.GetWaterImpurityDataXML(objStage.Concentrate_Stream, goConfigDB)
-        goRosa.GetWaterImpurityDataXML(objStage.permeate_stream, goConfigDB)
-        goRosa.GetWaterImpurityDataXML(objStage.RecircleStream, goConfigDB)
-
-
-        goRosa.GetWaterImpurityDataXML(objPass.feed_stream, goConfigDB)
-        goRosa.GetWaterImpurityDataXML(objPass.Concentrate_Stream, goConfigDB)
-        goRosa.GetWaterImpurityDataXML(objPass.permeate_stream, goConfigDB)
-
         goRosa.GetWaterImpurityDataXML(objItem.RO_System.feed_stream, goConfigDB)
         goRosa.GetWaterImpurityDataXML(objItem.RO_System.Concentrate_Stream, goConfigDB)
         goRosa.GetWaterImpurityDataXML(objItem.RO_System.permeate_stream, goConfigDB)
