@@ -209,10 +209,11 @@ ErrHand:
             If intMsg = 6 Then
                 ' CInt(Nothing) is 0, so the loop runs at least once. It repeats until the entry
                 ' lies in (0, 100]. A non-numeric entry, including a cancelled prompt, leaves
-                ' without adding a stream.
+                ' without adding a stream and puts the spinner back to the stream count.
                 While IsNothing(strFraction) Or (CInt(strFraction) > 100 Or CInt(strFraction) <= 0)
                     strFraction = InputBox("Enter feed percentage.", "NEW FEED", 10)
                     If Not IsNumeric(strFraction) Then
+                        udFeedStreams.Value = LatestStr
                         Exit Sub
                     End If
                     sngFraction = CDbl(strFraction) / 100

@@ -136,6 +136,9 @@ Public Class FeedScalingTests
     <Fact>
     Public Sub SecondFeedStreamMixesByItsShareAndIsRemovedWithTheSpinner()
         EnterWater()
+        ' Cancelling the share's InputBox adds no stream and puts the spinner back.
+        oStart.Answering({DialogResult.Yes}, Sub() oStart.Form.udFeedStreams.Value = 2, Sub(f) f.DialogResult = DialogResult.Cancel)
+        Assert.Equal({1, 1}, {Case1().WaterFeeds.Count, CInt(oStart.Form.udFeedStreams.Value)})
         ' After its message and its InputBox for the share (30%), the spinner's add path adds the
         ' stream and shares out the rest.
         Assert.Equal(2S, oStart.Call("AddWater2Feeds", "", 0.3))
