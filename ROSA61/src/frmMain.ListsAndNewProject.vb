@@ -112,7 +112,7 @@ errHandler:
         '--- Select the appropriate resource copy based on the current culture...
         With CultureInfo.CurrentCulture
             ' Only these two culture names add items. Under any other culture the list stays empty
-            ' and Wtype stays Nothing, and that value is written to Water_Type below.
+            ' and Wtype stays Nothing, so Water_Type is left as it was below.
             Select Case .Name
                 Case "en-US"
                     For Each rowWater In rowWaterTypes
@@ -146,8 +146,8 @@ errHandler:
             cboWater.ValueMember = "Value"
 
             ' The label found above is written back so Water_Type matches the current culture's
-            ' list text.
-            oProject.Item(cState.nCurrentCase).WaterFeeds.Item(cState.nCurrentFeed).Water_Type = Wtype
+            ' list text. A feed whose type is not in the list keeps its Water_Type.
+            If Not Wtype Is Nothing Then oProject.Item(cState.nCurrentCase).WaterFeeds.Item(cState.nCurrentFeed).Water_Type = Wtype
             oProject.Item(cState.nCurrentCase).WaterFeeds.Item(cState.nCurrentFeed).ID = nWaterID
 
             UpdateWaterTypeList()

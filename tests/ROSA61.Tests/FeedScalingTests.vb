@@ -163,6 +163,9 @@ Public Class FeedScalingTests
         Assert.Equal({"GS-4040", "GS-8040"}, oStart.Form.cboElements.Items.Cast(Of Object).Select(Function(o) oStart.Form.cboElements.GetItemText(o)))
         oStart.Run(Sub() oStart.Form.chkSmallComm.Checked = True)
         Assert.Equal(2, oStart.Form.cboWater.Items.Count)
+        ' Seawater is not in the small-commercial list: the list's first type is chosen, and the
+        ' feed keeps its name.
+        Assert.Equal("Surface Water (SDI < 5)", Case1().WaterFeeds(1).Water_Type)
         oStart.Run(Sub() oStart.Form.cboWater.SelectedIndex = 0)
         Assert.Equal({"GB-2540", "GB-4040"}, oStart.Form.cboElements.Items.Cast(Of Object).Select(Function(o) oStart.Form.cboElements.GetItemText(o)))
         oStart.Run(Sub() oStart.Form.chkSmallComm.Checked = False)
