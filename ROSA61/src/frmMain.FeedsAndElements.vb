@@ -397,7 +397,7 @@ ErrHand:
         Dim sESelect As String
         ' Stages are taken off the end one at a time. The loop stops when the count is no longer
         ' above intNum, or when RmStageinPass returns a non-empty message refusing the removal.
-        If intNum <= intStages Then
+        If intNum < intStages Then
             Do
                 sMsg = RmStageinPass(oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass), intStages)
                 intStages = oProject.Item(cState.nCurrentCase).RO_System.Passes.Item(cState.nCurrentPass).Stages.Count
