@@ -46,6 +46,7 @@ Public Class clsEVA
 		' Excel's current one.
 		If strResult <> "" And objExcel.DefaultFilePath <> strResult Then
 			objExcel.DefaultFilePath = strResult
+			objExcel.Quit()
 			objExcel = CType(CreateObject("Excel.Application"), Excel.ApplicationClass)
 		End If
 
@@ -173,7 +174,7 @@ Public Class clsEVA
 ErrorHandler: 
 		StatusBarPanel3.Text = "Error in ElementValueAnalysis routine!"
 		System.Windows.Forms.MessageBox.Show(Err.Description, "Element Value Analysis", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
-		ExcelCloseQuitObliterate(objExcel)
+		If Not objExcel Is Nothing Then ExcelCloseQuitObliterate(objExcel)
 		ElementValueAnalysis = False
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 	End Function

@@ -48,7 +48,9 @@ Public Class clsExcel
 
 ErrorHandler: 
 		MessageBox.Show(Err.Description, "clsExcel:ReadSS", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
-		xlApp.ActiveWorkbook.Close(True)
-		xlApp.Quit()
+		If Not xlApp Is Nothing Then
+			If Not xlApp.ActiveWorkbook Is Nothing Then xlApp.ActiveWorkbook.Close(True)
+			xlApp.Quit()
+		End If
 	End Function
 End Class
