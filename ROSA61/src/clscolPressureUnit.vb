@@ -50,6 +50,8 @@ Public Class c1PD
         bRecirc = bR
         If nScalingType = 1 Then
             bPhAdj = True
+        Else
+            bPhAdj = False
         End If
         P1()
         If bBlend Then AddP1Blend()
