@@ -1016,6 +1016,7 @@ errHandler:
         If oW Is Nothing Then Exit Sub
 
         mySQL = "SELECT * FROM XREF_LST_SOLUTES"
+        clsAppDB.GetConnection(goConnectDB)
         cMyCmd = New OleDb.OleDbCommand(mySQL, goConnectDB)
         cMyReader = cMyCmd.ExecuteReader
         ' Each column is cast directly, so a null column makes the cast fail and stops the load.
