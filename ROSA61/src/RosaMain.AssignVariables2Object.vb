@@ -164,11 +164,10 @@ Partial Module RosaMain
 
         '02/21/06 Below 3 lines should be moved upward if new proj or not otherwise if WDP imports the project file, 
         'the unit index for temp is forced as F instead of C.
-        If oProj.Temperature_Unit = 1 Then objItem.WaterFed.Temperature.Value = 25 : cState.sTemperatureUnit = "°C"
-        ' Unit index 1 forces 25 °C and index 2 forces 77 °F, which is the same temperature. This
-        ' replaces any imported temperature chosen above, and cState.dTemperature then takes
-        ' whatever value is left.
-        If oProj.Temperature_Unit = 2 Then objItem.WaterFed.Temperature.Value = 77 : cState.sTemperatureUnit = "°F"
+        If oProj.Temperature_Unit = 1 Then cState.sTemperatureUnit = "°C"
+        ' The temperature chosen above is in °C. Unit index 2 shows it in °F, so 25 °C becomes
+        ' 77 °F, and cState.dTemperature then takes that value.
+        If oProj.Temperature_Unit = 2 Then objItem.WaterFed.Temperature.Value = objItem.WaterFed.Temperature.Value * 1.8 + 32 : cState.sTemperatureUnit = "°F"
         cState.dTemperature = objItem.WaterFed.Temperature.Value
 
         objItem.WaterFed.Temperature.Unit_Index = oProj.Temperature_Unit
