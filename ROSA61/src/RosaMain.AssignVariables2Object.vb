@@ -167,7 +167,7 @@ Partial Module RosaMain
         If oProj.Temperature_Unit = 1 Then cState.sTemperatureUnit = "°C"
         ' The temperature chosen above is in °C. Unit index 2 shows it in °F, so 25 °C becomes
         ' 77 °F, and cState.dTemperature then takes that value.
-        If oProj.Temperature_Unit = 2 Then objItem.WaterFed.Temperature.Value = objItem.WaterFed.Temperature.Value * 1.8 + 32 : cState.sTemperatureUnit = "°F"
+        If oProj.Temperature_Unit = 2 Then objItem.WaterFed.Temperature.Value = goRosa.ConvertUnit(2, cROSAMain.QtyType.TemperatureUnit, objItem.WaterFed.Temperature.Value, 1, "modRosaMain:AssignVariables2Object") : cState.sTemperatureUnit = "°F"
         cState.dTemperature = objItem.WaterFed.Temperature.Value
 
         objItem.WaterFed.Temperature.Unit_Index = oProj.Temperature_Unit
